@@ -1,0 +1,140 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+using Solbevex;
+
+namespace Winforms_Example_9___Table_Properties_Dialog
+{
+    public class Form1 : Form
+    {
+        private System.ComponentModel.IContainer components;
+
+        public Form1()
+        {
+            // Handler is attached before InitializeComponent so the toolbar button is added once
+            // the control exists at load.
+            Load += Form1_Load;
+            InitializeComponent();
+        }
+
+        internal virtual HTMLEditControl HtmlEditControl1 { get; set; }
+
+
+        private void Form1_Load(object sender, EventArgs e)
+        {
+            //add a toolstrip menu.button
+            var OButton2 = HtmlEditControl1.ToolStripItems.Add("Table Properties");
+            OButton2.Padding = new Padding(3);
+            OButton2.Click += btnTableProperties_Click;
+        }
+
+
+        private void btnTableProperties_Click(object sender, EventArgs e)
+        {
+            var O = FindTableELement(HtmlEditControl1.CurrentWindowsFormsElement);
+            var O2 = new frmTableProperties();
+            // A null table puts the dialog in adding mode; the row/column prefill and the final
+            // bgColor update are both skipped then.
+            O2.Adding = O == null;
+            if (O2.Adding == false)
+            {
+                try
+                {
+                    O2.txtRows.Text = Conversions.ToString(O.GetElementsByTagName("TR").Count);
+                    // Column count is taken from the first row only, so a table with no rows
+                    // throws here and is reported by the message box instead.
+                    O2.txtColumns.Text = Conversions.ToString(O.GetElementsByTagName("TR")[0].GetElementsByTagName("TD").Count);
+                }
+                catch (Exception ex)
+                {
+                    Interaction.MsgBox("Table element has no rows or first row has on coloumns.", MsgBoxStyle.OkOnly);
+                }
+
+                //fill in the values
+                var myDic = new Dictionary<string, string>();
+                foreach (var myStyles in (O.Style ?? "").Split(';'))
+                {
+                    try
+                    {
+                        // Entries without a colon, such as the empty one after a trailing
+                        // semicolon, throw and are skipped; a repeated property name also throws,
+                        // so the first value wins.
+                        myDic.Add(myStyles.Split(':')[0], myStyles.Split(':')[1]);
+                    }
+                    catch (Exception ex)
+                    {
+                    }
+                }
+            }
+
+            O2.ShowDialog(this);
+
+
+            //we need to edit the element
+            if (O2.Cancelled == false && O != null)
+            {
+                // An empty colour box clears the attribute instead of writing an empty value.
+                if (Operators.CompareString(O2.txtBackgroundColor.Text, "", false) != 0)
+                    O.SetAttribute("bgColor", O2.txtBackgroundColor.Text);
+                else
+                    O.SetAttribute("bgColor", null);
+            }
+
+            O2.Close();
+        }
+
+
+        private HtmlElement FindTableELement(HtmlElement element)
+        {
+            // Walks up from the cursor element through parents; stops with null at the document
+            // root or when nothing is under the cursor, so a click outside any table yields null.
+            return element is null ? (HtmlElement)null : element.TagName.ToLowerInvariant() == "html" ? null : element.TagName.ToLower() == "table" ? (HtmlElement)element : FindTableELement(element.Parent);
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            try
+            {
+                if (disposing && components != null)
+                    components.Dispose();
+            }
+            finally
+            {
+                base.Dispose(disposing);
+            }
+        }
+
+        private void InitializeComponent()
+        {
+            components = new System.ComponentModel.Container();
+            HtmlEditControl1 = new HTMLEditControl();
+            SuspendLayout();
+            HtmlEditControl1.BaseURL = null;
+            HtmlEditControl1.CleanMSWordHTMLOnPaste = true;
+            HtmlEditControl1.CSSText = null;
+            HtmlEditControl1.Dock = DockStyle.Fill;
+            HtmlEditControl1.DocumentHTML = null;
+            HtmlEditControl1.FontsList = null;
+            HtmlEditControl1.HiddenButtons = null;
+            HtmlEditControl1.ImageStorageLocation = null;
+            HtmlEditControl1.InCodeView = false;
+            HtmlEditControl1.LanguageFile = null;
+            HtmlEditControl1.Location = new Point(0, 0);
+            HtmlEditControl1.Name = "HtmlEditControl1";
+            HtmlEditControl1.Size = new Size(800, 450);
+            HtmlEditControl1.TabIndex = 0;
+            HtmlEditControl1.ToolstripImageScalingSize = new Size(16, 16);
+            HtmlEditControl1.UseParagraphAsDefault = true;
+            AutoScaleDimensions = new SizeF(6f, 13f);
+            AutoScaleMode = AutoScaleMode.Font;
+            ClientSize = new Size(800, 450);
+            Controls.Add(HtmlEditControl1);
+            Name = "Form1";
+            Text = "Form1";
+            ResumeLayout(false);
+        }
+    }
+}

@@ -1,0 +1,294 @@
+Imports Solbevex.mshtml
+
+Namespace Solbevex
+Partial Public Class HTMLEditControl
+    Inherits UserControl
+
+    Friend StartMarker As String = ""
+    Friend EndMarker As String = ""
+    Friend SavedStartMarker As String = ""
+    Friend SavedEndMarker As String = ""
+    Private _highlightEnabled As Boolean = False
+    Private _blankPageUrl As String = ""
+    Private _toolbarMenu As HtmlEntityMap.HtmlEntityDecoder
+    Private _browser As Browsing.ExtendedWebBrowser
+    Private _codeViewActive As Boolean
+    Private _currentElement As HtmlElement
+    Private _isAutoRefresh As Boolean = True
+    Private _checkCounter As Integer = 45
+    Private _refreshTimer As New Timer
+    Private _defaultFormat As String = ""
+    Private _isEnabled As Object = True
+    Private _borderWidth As Integer = CInt("")
+    Private _defaultColor As String = ""
+    Private _cleanPastedHtml As Boolean = True
+    Private _allowScripts As Boolean = True
+    Private _documentHeader As String
+    Private _codeEditor As HTMLEditControl.CodeEdit
+    Private _foundHandle As IntPtr = IntPtr.Zero
+
+    Public Sub Remove_Link()
+        On Error Resume Next
+        _browser.Document.ExecCommand("unLink", False, True)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub undo_document()
+        On Error Resume Next
+        If _codeViewActive Then
+            RichTextBox1.Undo()
+        Else
+            _browser.Document.ExecCommand("undo", False, True)
+            RefreshCurrentElement()
+        End If
+
+        IsDirty = True
+    End Sub
+
+    Public Sub redo_document()
+        On Error Resume Next
+        If _codeViewActive Then
+            RichTextBox1.Redo()
+        Else
+            _browser.Document.ExecCommand("redo", False, True)
+            RefreshCurrentElement()
+        End If
+
+        IsDirty = True
+    End Sub
+
+    Public Sub numbered_list()
+        On Error Resume Next
+        _browser.Document.ExecCommand("insertorderedlist", False, True)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub unnumbered_list()
+        On Error Resume Next
+        _browser.Document.ExecCommand("insertunorderedlist", False, True)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub print_Document(Optional ByVal DontShowDialog As Boolean = False)
+        On Error Resume Next
+        If DontShowDialog = True Then
+            _browser.Print()
+        Else
+            _browser.ShowPrintDialog()
+        End If
+
+    End Sub
+
+    Public Sub print_Preview()
+        On Error Resume Next
+        _browser.ShowPrintPreviewDialog()
+
+    End Sub
+
+
+#Region "Component Designer generated code"
+	Public Sub New()
+		MyBase.New()
+
+        TableOptionsToolStripMenuItem = New PaletteButtons.PaletteDropDownButton()
+
+		InitializeComponent()
+
+		'Add any initialization after the InitializeComponent() call.
+
+
+        Me.SuspendLayout()
+        Dim editor As New CodeEdit
+        editor.Initialize(Me.RichTextBox1)
+
+        Me._codeEditor = editor
+
+        InitializeBrowser()
+
+        _toolbarMenu = New HtmlEntityMap.HtmlEntityDecoder()
+
+        Me.ResumeLayout(False)
+    End Sub
+#End Region
+
+	Private Sub InitializeBrowser()
+        On Error Resume Next
+        _codeViewActive = False
+        RichTextBox1.Parent = Me.SplitContainer1.Panel2
+		If Me.DesignMode Then Exit Sub
+		_documentHeader = "<html>"
+		_browser = New Browsing.ExtendedWebBrowser With {.Dock = DockStyle.Fill, .TabIndex = 1, .Parent = Me.SplitContainer1.Panel2, .WebBrowserShortcutsEnabled = True, .Name = "DocWebBrowser1"}
+        AddHandler _browser.DocumentCompleted, AddressOf OnBrowserDocumentCompleted
+        AddHandler _browser.LostFocus, AddressOf OnEditorLostFocus
+		AddHandler _browser.GotFocus, AddressOf OnBrowserGotFocus
+        AddHandler _browser.Navigating, AddressOf OnBrowserNavigating
+        Me.SplitContainer1.Panel2.Controls.Add(_browser)
+		_browser.ScriptErrorsSuppressed = True
+        _browser.DocumentText = _documentHeader & ""
+		_browser.CausesValidation = True
+		_browser.IsWebBrowserContextMenuEnabled = False
+		_browser.ScriptErrorsSuppressed = True
+		_browser.WebBrowserShortcutsEnabled = True
+        _browser.AllowWebBrowserDrop = True
+
+        _browser.BringToFront()
+    End Sub
+
+    Private Sub ToggleCodeView_Click(sender As Object, e As EventArgs) Handles tsbShowCode.Click
+		If Not CheckLicense(sender) Then Me.InCodeView = Not _codeViewActive
+	End Sub
+
+	Private Sub JustifyLeft_Click(sender As Object, e As EventArgs) Handles tsbAlignLeft.Click
+		If Not CheckLicense(sender) Then Me.Justify_Left()
+	End Sub
+
+	Private Sub JustifyCenter_Click(sender As Object, e As EventArgs) Handles tsbAlignCentre.Click
+		If Not CheckLicense(sender) Then Me.Justify_Center()
+	End Sub
+
+	Private Sub JustifyRight_Click(sender As Object, e As EventArgs) Handles tsbAlignRight.Click
+		If Not CheckLicense(sender) Then Me.Justify_Right()
+	End Sub
+
+	Private Sub Bold_Click(sender As Object, e As EventArgs) Handles tsbBold.Click
+		If Not CheckLicense(sender) Then Me.bold_document()
+	End Sub
+
+	Private Sub Italic_Click(sender As Object, e As EventArgs) Handles tsbItalic.Click
+		If Not CheckLicense(sender) Then Me.Italic_document()
+	End Sub
+
+	Private Sub Underline_Click(sender As Object, e As EventArgs) Handles tsbUnderline.Click
+		If Not CheckLicense(sender) Then Me.Underline_document()
+	End Sub
+
+	Private Sub Strikeout_Click(sender As Object, e As EventArgs) Handles tsbStrikeout.Click
+		If Not CheckLicense(sender) Then Me.Strikeout_document()
+	End Sub
+
+	Private Sub Undo_Click(sender As Object, e As EventArgs) Handles tsbUndo.Click
+		If Not CheckLicense(sender) Then Me.undo_document()
+	End Sub
+
+	Private Sub Redo_Click(sender As Object, e As EventArgs) Handles tsbRedo.Click
+		If Not CheckLicense(sender) Then Me.redo_document()
+	End Sub
+
+	Private Sub Subscript_Click(sender As Object, e As EventArgs) Handles tsbSubscript.Click
+		If Not CheckLicense(sender) Then Me.Subscript_document()
+	End Sub
+
+	Private Sub Superscript_Click(sender As Object, e As EventArgs) Handles tsbSuperscript.Click
+		If Not CheckLicense(sender) Then Me.Superscript_document()
+	End Sub
+
+	Private Sub Indent_Click(sender As Object, e As EventArgs) Handles tsbIndent.Click
+		If Not CheckLicense(sender) Then Me.Indent_document()
+	End Sub
+
+	Private Sub Outdent_Click(sender As Object, e As EventArgs) Handles tsbOutdent.Click
+		If Not CheckLicense(sender) Then Me.Outdent_document()
+	End Sub
+
+	Private Sub NumberedList_Click(sender As Object, e As EventArgs) Handles tsbOrderedList.ButtonClick
+		If Not CheckLicense(sender) Then Me.numbered_list()
+	End Sub
+
+	Private Sub ListStyle_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tsbOrderedList.DropDownItemClicked
+		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("ListParagraph")
+		Dim o As mshtml.IHTMLTxtRange
+        Try
+            If TargetStyleSheet Is Nothing Then
+
+                Me.numbered_list()
+
+                o = Me._browser.Document.DomDocument.selection.createRange
+                Me._currentElement = CreateHtmlElement(o.parentElement(), Me._browser)
+                TargetStyleSheet = FindLinkAncestor("ListParagraph")
+            End If
+            BeginUndoUnit()
+            Select Case e.ClickedItem.ToolTipText
+                Case "Return to Normal"
+                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "normal")
+                Case "Bold"
+                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "bolder")
+                Case "Medium"
+                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "medium")
+                Case "Semi Bold"
+                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "600")
+                Case "Extra Bold"
+                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "800")
+                Case Else
+                    TargetStyleSheet.Style = RemoveSelector(TargetStyleSheet.Style, "font-weight")
+            End Select
+            EndUndoUnit()
+        Catch
+        End Try
+        Me._browser.Document.Body.Focus()
+        ShowCaret()
+		RefreshCurrentElement()
+		IsDirty = True
+	End Sub
+
+	Private Sub UnnumberedList_Click(sender As Object, e As EventArgs) Handles tsbUnorderedList.ButtonClick
+		If Not CheckLicense(sender) Then Me.unnumbered_list()
+	End Sub
+
+	Private Sub BulletStyle_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tsbUnorderedList.DropDownItemClicked
+		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("BulletParagraph")
+		Dim o As mshtml.IHTMLTxtRange
+        Try
+            If TargetStyleSheet Is Nothing Then
+                Me.unnumbered_list()
+				o = Me._browser.Document.DomDocument.selection.createRange
+				Me._currentElement = CreateHtmlElement(o.parentElement(), Me._browser)
+				TargetStyleSheet = FindLinkAncestor("BulletParagraph")
+			End If
+			BeginUndoUnit()
+			Select Case e.ClickedItem.ToolTipText
+				Case "Return to Normal"
+					TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "normal")
+				Case "Bold"
+					TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "bolder")
+				Case Else
+					TargetStyleSheet.Style = RemoveSelector(TargetStyleSheet.Style, "font-weight")
+			End Select
+			EndUndoUnit()
+		Catch
+		End Try
+		Me._browser.Document.Body.Focus()
+		ShowCaret()
+		RefreshCurrentElement()
+		IsDirty = True
+	End Sub
+
+	Private Sub Print_Click(sender As Object, e As EventArgs) Handles tsbPrint.Click
+		If Not CheckLicense(sender) Then If _codeViewActive Then RichTextExtensions.RichTextHelpers.ApplySyntaxHighlighting(RichTextBox1) Else Me.print_Document()
+	End Sub
+
+	Private Sub JustifyFull_Click(sender As Object, e As EventArgs) Handles tsbAlignJustify.Click
+		If Not CheckLicense(sender) Then Me.Justify_Full()
+	End Sub
+
+	Private Sub RemoveFormatting_Click(sender As Object, e As EventArgs) Handles tsbRemoveFormatting.Click
+		If Not CheckLicense(sender) Then Me.Remove_Formatting()
+	End Sub
+
+	Private Sub InsertLink_Click(sender As Object, e As EventArgs)
+		If Not CheckLicense(sender) Then Me.Insert_Link()
+	End Sub
+
+	Private Sub RemoveLink_Click(sender As Object, e As EventArgs)
+		If Not CheckLicense(sender) Then Me.Remove_Link()
+	End Sub
+
+	Private Sub OnHtmlElementError(sender As Object, e As HtmlElementErrorEventArgs)
+		' Ignore the error and suppress the displaying of a script-error dialog.
+		e.Handled = True
+	End Sub
+
+End Class
+End Namespace

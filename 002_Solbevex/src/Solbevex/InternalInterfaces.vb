@@ -1,0 +1,128 @@
+Imports System.Runtime.InteropServices
+
+Namespace Solbevex
+
+    ''' <summary>
+    ''' Members take 0 to 4 in declared order, so None is the value of an unset Palette. Inserting a
+    ''' member shifts every later value.
+    ''' </summary>
+    Public Enum Palette
+        None
+        Basic
+        Extended
+        Extended2
+        Extended3
+    End Enum
+
+    ''' <summary>
+    ''' The engine calls these methods by vtable slot in declared order, so adding, removing or
+    ''' reordering members makes calls land on the wrong native method.
+    ''' </summary>
+    <ComImport, Guid("3050f69e-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> Interface IDisplayServices
+        Sub CreateDisplayPointer(ByVal ppDispPointer As IDisplayPointer)
+        Sub GetCaret(ByVal ppCaret As IHTMLCaret)
+        Sub HasFlowLayout(ByVal plElement As IHTMLElement, ByVal pfHasFlowLayout As Integer)
+        Sub ScrollRectIntoView(ByVal plElement As IHTMLElement, ByVal rect As tagRect)
+
+        Structure tagRect
+            Dim top, left, right, bottom As Long
+        End Structure
+    End Interface
+
+    ''' <summary>
+    ''' ComImport with this Guid turns a cast to this type into a QueryInterface for that id. The
+    ''' cast throws if the object lacks it.
+    ''' </summary>
+    <ComImport, InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("3050f55f-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True)> Interface HTMLDocument
+        Function CreateElement(ByVal TagName As String) As IHTMLElement
+    End Interface
+
+    ''' <summary>
+    ''' As a dual interface, calls can go through vtable slots in declared order or through dispatch
+    ''' ids, so both the member order and the DispId values must stay as they are.
+    ''' </summary>
+    <ComImport, InterfaceType(ComInterfaceType.InterfaceIsDual), Guid("3050f1ff-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> Interface IHTMLElement
+        <DispId(-2147417611)> Function setAttribute(<MarshalAs(UnmanagedType.BStr)> ByVal strAttributeName As String, ByVal AttributeValue As Object, ByVal lFlags As Integer) As Object
+        Property innerHTML() As <MarshalAs(UnmanagedType.BStr)> String
+        Property innerText() As <MarshalAs(UnmanagedType.BStr)> String
+        Property parentElement() As IHTMLElement
+        Property tagName() As <MarshalAs(UnmanagedType.BStr)> String
+        <DispId(-2147417093)> Sub scrollIntoView(ByVal varargStart As Boolean)
+        Property sourceIndex() As Integer
+    End Interface
+
+    ''' <summary>
+    ''' Calls go through IDispatch, so the property names, not their order, have to match the
+    ''' engine's.
+    ''' </summary>
+    <System.Runtime.InteropServices.ComImport(), _
+    System.Runtime.InteropServices.Guid("3050f220-98b5-11cf-bb82-00aa00bdce0b"), _
+    System.Runtime.InteropServices.InterfaceType(ComInterfaceType.InterfaceIsIDispatch), _
+    System.Runtime.InteropServices.ComVisibleAttribute(True)> _
+    Interface IHTMLAnchorElement
+        Property href() As <MarshalAs(UnmanagedType.BStr)> String
+        Property pathname() As <MarshalAs(UnmanagedType.BStr)> String
+        Property protocol() As <MarshalAs(UnmanagedType.BStr)> String
+        Property target() As <MarshalAs(UnmanagedType.BStr)> String
+    End Interface
+
+    <System.Runtime.InteropServices.GuidAttribute("3050f21e-98b5-11cf-bb82-00aa00bdce0b"), _
+    System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown), _
+    System.Runtime.InteropServices.ComVisibleAttribute(True), _
+    System.Runtime.InteropServices.TypeLibTypeAttribute(TypeLibTypeFlags.FDispatchable)> _
+    Interface IHTMLTable
+        Property align() As <MarshalAs(UnmanagedType.BStr)> String
+    End Interface
+
+
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+    System.Runtime.InteropServices.GuidAttribute("3050f220-98b5-11cf-bb82-00aa00bdce0b"), _
+    System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown), _
+    System.Runtime.InteropServices.ComVisibleAttribute(True)> _
+    Interface IHTMLTxtRange
+        Function pasteHTML(ByVal HTML As String) As <MarshalAs(UnmanagedType.I8)> Long
+    End Interface
+
+
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+System.Runtime.InteropServices.GuidAttribute("3050f604-98b5-11cf-bb82-00aa00bdce0b"), _
+System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown), _
+System.Runtime.InteropServices.ComVisibleAttribute(True)> _
+Interface IHTMLCaret
+        ''' <summary>
+        ''' Values 0 to 3 follow declaration order and go straight to the engine, so the order must
+        ''' not change.
+        ''' </summary>
+        Enum CARET_DIRECTION
+            CARET_DIRECTION_INDETERMINATE
+            CARET_DIRECTION_SAME
+            CARET_DIRECTION_BACKWARD
+            CARET_DIRECTION_FORWARD
+        End Enum
+
+        Structure tagPOINT
+            Dim X As Long
+            Dim Y As Long
+        End Structure
+
+        Sub MoveCaretToPointer(ByVal pDispPointer As IDisplayPointer, ByVal fScrollIntoView As Boolean, ByVal eDir As CARET_DIRECTION)
+        Sub MoveCaretToPointerEx(ByVal pDispPointer As IDisplayPointer, ByVal fVisible As Boolean, ByVal fScrollIntoView As Boolean, ByVal eDir As CARET_DIRECTION)
+        Sub MoveMarkupPointerToCaret(ByVal pIMarkupPointer As IMarkupPointer)
+        Sub MoveDisplayPointerToCaret(ByVal pDispPointer As IDisplayPointer)
+        Sub IsVisible(ByRef pIsVisible As Boolean)
+        Sub Show(ByVal fScrollIntoView As Boolean)
+        Sub Hide()
+        ''' <summary>
+        ''' LPWStr passes a null-terminated UTF-16 buffer, and the length goes separately in lLen.
+        ''' </summary>
+        Sub InsertText(<MarshalAs(UnmanagedType.LPWStr)> ByVal pText As String, ByVal lLen As Integer)
+        Sub ScrollIntoView()
+        ''' <summary>
+        ''' pPoint is ByRef so the engine writes the location back into the caller's structure.
+        ''' </summary>
+        Sub GetLocation(ByRef pPoint As tagPOINT, ByVal fTranslate As Boolean)
+        Sub GetCaretDirection(ByRef peDir As CARET_DIRECTION)
+        Sub SetCaretDirection(ByVal eDir As CARET_DIRECTION)
+    End Interface
+
+End Namespace
