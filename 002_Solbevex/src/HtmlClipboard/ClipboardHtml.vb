@@ -194,7 +194,7 @@ Friend Class ClipboardHtml
                         ' The HTML range is cut from the bytes that ConvertToUTF8 returns. Any
                         ' failure here is swallowed, which leaves _HTMLString as Nothing.
                         Dim arr As Byte() = ConvertToUTF8(p_htmlClipboardString)
-                        Dim tmp As Byte() = New [Byte](l_EndHTML - l_StartHTML) {}
+                        Dim tmp As Byte() = New [Byte](l_EndHTML - l_StartHTML - 1) {}
                         Array.Copy(arr, l_StartHTML, tmp, 0, l_EndHTML - l_StartHTML)
                         _HTMLString = Encoding.UTF8.GetString(tmp)
                     Catch exc As Exception

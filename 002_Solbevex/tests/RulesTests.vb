@@ -1,0 +1,53 @@
+Imports CookieStrings
+Imports HtmlClipboard
+Imports ProductKeyValidation
+
+' The rules that the licence, the style editing and the clipboard paste rest on.
+Public Class RulesTests
+
+    <Theory>
+    <InlineData("COD1234F5010F2E5")>
+    <InlineData("COD1234F5011F2E50")>
+    <InlineData("COD12A4F5010F2E50")>
+    <InlineData("COD1234G5010F2E50")>
+    Public Sub ProductKeyValidatorRejectsKeysThatBreakARule(key As String)
+        Assert.False(New ProductKeyValidator(key).IsValid)
+        Assert.False(New ProductKeyValidator("UCD" & Mid(key, 4) & "FREE", True).IsValid)
+        Assert.False(New ProductKeyValidator("XYZ" & Mid(key, 4)).IsValid)
+    End Sub
+
+    <Fact>
+    Public Sub KeyValueStoreParsesAndRewritesPairs()
+        Dim store As New KeyValueStore(" Color : red ;; width:10;bad;k:a:b;color:blue")
+        Assert.Equal("blue", store.GetValue("COLOR"))
+        Assert.Equal("10", store.GetValue("width"))
+        Assert.False(store.ContainsKey("bad"))
+        Assert.Null(store.GetValue("k"))
+        store.SetKey("Height", "5")
+        store.RemoveKey("width")
+        Assert.Equal("color:blue;height:5", store.GetRawValue())
+    End Sub
+
+    Private Shared Function ClipboardText(html As String, fragment As String) As String
+        Dim header As String = "Version:0.9" & vbCrLf & "StartHTML:{0:D8}" & vbCrLf & "EndHTML:{1:D8}" & vbCrLf & "StartFragment:{2:D8}" & vbCrLf & "EndFragment:{3:D8}" & vbCrLf & "SourceURL:http://example.org/a" & vbCrLf
+        Dim start As Integer = String.Format(header, 0, 0, 0, 0).Length
+        Dim fragmentStart As Integer = start + html.IndexOf(fragment)
+        Return String.Format(header, start, start + html.Length, fragmentStart, fragmentStart + fragment.Length) & html
+    End Function
+
+    <Fact>
+    Public Sub ClipboardHtmlReadsTheOffsetsOfItsHeader()
+        Dim clip As New ClipboardHtml(ClipboardText("<html><body><b>bold</b></body></html>", "<b>bold</b>"))
+        Assert.Equal("0.9", clip.GetVersion)
+        Assert.Equal("<html><body><b>bold</b></body></html>", clip.GetHtml)
+        Assert.Equal("<b>bold</b>", clip.GetFragment)
+        Assert.Equal("http://example.org/a", clip.GetSourceUrl.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ClipboardHtmlRejectsAHeaderWithoutOffsets()
+        Assert.Throws(Of FormatException)(Function() New ClipboardHtml("Version:0.9" & vbCrLf & "<b>x</b>"))
+        Assert.Throws(Of FormatException)(Function() New ClipboardHtml("Version:0.9" & vbCrLf & "EndHTML:00000010" & vbCrLf))
+    End Sub
+
+End Class
