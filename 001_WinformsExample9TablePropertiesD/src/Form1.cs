@@ -35,18 +35,18 @@ namespace Winforms_Example_9___Table_Properties_Dialog
         private void btnTableProperties_Click(object sender, EventArgs e)
         {
             var O = FindTableELement(HtmlEditControl1.CurrentWindowsFormsElement);
-            var O2 = new frmTableProperties();
+            var O2 = new frmTableProperties(HtmlEditControl1.LanguageFile);
             // A null table puts the dialog in adding mode; the row/column prefill and the final
             // bgColor update are both skipped then.
-            O2.Adding = O == null;
-            if (O2.Adding == false)
+            if (O != null) O2.TableObject = O.DomElement;
+            if (O2.TableObject != null)
             {
                 try
                 {
-                    O2.txtRows.Text = Conversions.ToString(O.GetElementsByTagName("TR").Count);
+                    O2.nupTableRows.Text = Conversions.ToString(O.GetElementsByTagName("TR").Count);
                     // Column count is taken from the first row only, so a table with no rows
                     // throws here and is reported by the message box instead.
-                    O2.txtColumns.Text = Conversions.ToString(O.GetElementsByTagName("TR")[0].GetElementsByTagName("TD").Count);
+                    O2.nupTableCols.Text = Conversions.ToString(O.GetElementsByTagName("TR")[0].GetElementsByTagName("TD").Count);
                 }
                 catch (Exception ex)
                 {
@@ -74,11 +74,11 @@ namespace Winforms_Example_9___Table_Properties_Dialog
 
 
             //we need to edit the element
-            if (O2.Cancelled == false && O != null)
+            if (O2.UserCancelled == false && O != null)
             {
                 // An empty colour box clears the attribute instead of writing an empty value.
-                if (Operators.CompareString(O2.txtBackgroundColor.Text, "", false) != 0)
-                    O.SetAttribute("bgColor", O2.txtBackgroundColor.Text);
+                if (Operators.CompareString(O2.txtTableBackgroundColor.Text, "", false) != 0)
+                    O.SetAttribute("bgColor", O2.txtTableBackgroundColor.Text);
                 else
                     O.SetAttribute("bgColor", null);
             }

@@ -100,9 +100,9 @@ ErrorHandler:
         ' word end. An offset of 0 skips the loop.
         For i = 0 To _offset - 1
             markupServices.MoveRangeToPointers(selStart, selEnd, Selection)
-            selStart.MoveUnit(TextUnits.MoveUnit.NextWordBegin)
+            selStart.MoveUnit(Solbevex.mshtml.TextUnits.MoveUnit.MOVEUNIT_NEXTWORDBEGIN)
             'Move the end pointer one word to the right
-            selEnd.MoveUnit(TextUnits.MoveUnit.NextWordEnd)
+            selEnd.MoveUnit(Solbevex.mshtml.TextUnits.MoveUnit.MOVEUNIT_NEXTWORDEND)
 
         Next
 
@@ -125,7 +125,7 @@ ErrorHandler:
         ' The start pointer is passed through the caret so the caret shows at the word before the
         ' range is built.
         displayPointer.MoveToMarkupPointer(selStart, Nothing)
-        selCaret.MoveCaretToPointer(displayPointer, True, NsQvDDdO1fxeWwcoDBj.CaretMoveMode.Same)
+        selCaret.MoveCaretToPointer(displayPointer, True, Solbevex.mshtml.CARET_DIRECTION.CARET_DIRECTION_SAME)
         selCaret.Show(True)
         selCaret.MoveMarkupPointerToCaret(selStart)
         markupServices.MoveRangeToPointers(selStart, selEnd, Selection)

@@ -80,12 +80,12 @@ Friend Class HyperlinkDialog
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        m_Ok = False
+        m_Ok = True
         Me.Hide()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        m_Ok = True
+        m_Ok = False
         Me.Hide()
     End Sub
     Private Sub cboProtocol_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboProtocol.SelectedIndexChanged

@@ -9,7 +9,7 @@ Friend Class ImageSnapHandler
     ''' </summary>
     Private ReadOnly m_OriginalSizes As New Dictionary(Of String, Size)
 
-    Private Sub IHTMLEditHost_SnapRect(ByVal e As IHTMLElement, ByRef p As Win32.RECT, ByVal eHandle As Ljawrydh5v3JNVt0OYi.SnapEdge) Implements IHTMLEditHost.SnapRect
+    Private Sub IHTMLEditHost_SnapRect(ByVal e As IHTMLElement, ByRef p As RECT, ByVal eHandle As SnapEdge) Implements IHTMLEditHost.SnapRect
         Dim img As ComInterfaces.IHTMLImgElement = TryCast(e, ComInterfaces.IHTMLImgElement)
         If img IsNot Nothing Then
             Dim key As String = String.Format(StringResources.StringLookup.XjLScbqW3S(13686), e.id, img.src)
@@ -21,7 +21,7 @@ Friend Class ImageSnapHandler
             Dim newWidth As Integer
             Dim newHeight As Single
             Select Case eHandle
-                Case Ljawrydh5v3JNVt0OYi.SnapEdge.Left, Ljawrydh5v3JNVt0OYi.SnapEdge.Right
+                Case SnapEdge.Left, SnapEdge.Right
                     ' Example with original 200x100 dragged to 150 wide: ratio 0.5, so the height
                     ' becomes 75.
                     Dim sngRatio As Single = CSng(siz.Height) / CSng(siz.Width)
@@ -34,9 +34,9 @@ Friend Class ImageSnapHandler
                     p.bottom = p.top + newHeight
                     img.width = newWidth
                     img.height = newHeight
-                Case Ljawrydh5v3JNVt0OYi.SnapEdge.Top, Ljawrydh5v3JNVt0OYi.SnapEdge.Bottom,
-                     Ljawrydh5v3JNVt0OYi.SnapEdge.TopLeft, Ljawrydh5v3JNVt0OYi.SnapEdge.TopRight,
-                     Ljawrydh5v3JNVt0OYi.SnapEdge.BottomLeft, Ljawrydh5v3JNVt0OYi.SnapEdge.BottomRight
+                Case SnapEdge.Top, SnapEdge.Bottom,
+                     SnapEdge.TopLeft, SnapEdge.TopRight,
+                     SnapEdge.BottomLeft, SnapEdge.BottomRight
                     ' In this branch newWidth holds the dragged height and newHeight the width.
                     ' With 200x100 and a height of 50, the width is 100.
                     Dim sngRatio As Single = CSng(siz.Width) / CSng(siz.Height)

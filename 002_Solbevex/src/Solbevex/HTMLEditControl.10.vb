@@ -132,7 +132,7 @@ Partial Public Class HTMLEditControl
                     If NormalizeAttributeValue(FindLinkAncestor("A").GetAttribute("href")) <> "" Then
                         Insert_Link()
                     Else
-                        Remove_Link(Me, Nothing)
+                        Remove_Link()
                     End If
                 Else
                     SelectEditorRange("content")
@@ -397,5 +397,122 @@ Partial Public Class HTMLEditControl
         UpdateToolDom()
 
     End Sub
+    Private Const ev_KeyDown As String = "KeyDown"
+    Private Const USER_PREVIEWCLICK As String = "PreviewClick"
+
+    ''' <summary>
+    ''' Inserts an element at the selection and returns it: a tag name ("img") gives an empty
+    ''' element, markup ("&lt;SPAN&gt;&lt;B&gt;&amp;nbsp;&lt;/B&gt;&lt;/SPAN&gt;") its outer element.
+    ''' </summary>
+    Private Function InsertHTMLElement(ByVal tagOrHtml As String) As HtmlElement
+        Dim id As String = "ins" & Guid.NewGuid().ToString("N")
+        Dim markup As String
+        If tagOrHtml.StartsWith("<") Then
+            Dim close As Integer = tagOrHtml.IndexOf(">"c)
+            markup = tagOrHtml.Substring(0, close) & " id=" & id & tagOrHtml.Substring(close)
+        ElseIf NoClosingTag(tagOrHtml) Then
+            markup = "<" & tagOrHtml & " id=" & id & ">"
+        Else
+            markup = "<" & tagOrHtml & " id=" & id & "></" & tagOrHtml & ">"
+        End If
+        Dim range As mshtml.IHTMLTxtRange = CType(CObj(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2)).selection.createRange(), mshtml.IHTMLTxtRange)
+        range.pasteHTML(markup)
+        Dim element As HtmlElement = _browser.Document.GetElementById(id)
+        element.Id = Nothing
+        Return element
+    End Function
+
+    ''' <summary>
+    ''' Inserts a table of empty cells at the selection and returns it.
+    ''' </summary>
+    Private Function InsertTable(ByVal rows As Integer, ByVal columns As Integer) As HtmlElement
+        Dim builder As New System.Text.StringBuilder("<TABLE border=1>")
+        For r As Integer = 1 To rows
+            builder.Append("<TR>")
+            For c As Integer = 1 To columns
+                builder.Append("<TD>&nbsp;</TD>")
+            Next
+            builder.Append("</TR>")
+        Next
+        builder.Append("</TABLE>")
+        Return InsertHTMLElement(builder.ToString())
+    End Function
+
+    ''' <summary>
+    ''' Wraps the range in the new element through the engine's markup services.
+    ''' </summary>
+    Private Sub InsertMarkupElement(ByVal element As HtmlElement, ByVal document As mshtml.IHTMLDocument2, ByVal range As mshtml.IHTMLTxtRange)
+        Dim services As mshtml.IMarkupServices = CType(document, mshtml.IMarkupServices)
+        Dim pStart As mshtml.IMarkupPointer = Nothing, pEnd As mshtml.IMarkupPointer = Nothing
+        services.CreateMarkupPointer(pStart)
+        services.CreateMarkupPointer(pEnd)
+        services.MovePointersToRange(range, pStart, pEnd)
+        services.InsertElement(CType(element.DomElement, mshtml.IHTMLElement), pStart, pEnd)
+        Marshal.ReleaseComObject(pStart)
+        Marshal.ReleaseComObject(pEnd)
+    End Sub
+
+    ''' <summary>
+    ''' Sets one property in an inline style ("name:value;name:value").
+    ''' </summary>
+    Private Function ChangeSelector(ByVal style As String, ByVal name As String, ByVal value As String) As String
+        Dim store As New CookieStrings.KeyValueStore(style)
+        store.SetKey(name, value)
+        Return store.GetRawValue()
+    End Function
+
+    Private Function RemoveSelector(ByVal style As String, ByVal name As String) As String
+        Dim store As New CookieStrings.KeyValueStore(style)
+        store.RemoveKey(name)
+        Return store.GetRawValue()
+    End Function
+
+    Private Function NormalizeAttributeValue(ByVal value As String) As String
+        Return If(value, "").Trim()
+    End Function
+
+    ''' <summary>
+    ''' An empty target is removed rather than written as an empty attribute.
+    ''' </summary>
+    Private Function GV_Edit_Apply_NoTarget(ByVal target As String) As String
+        If NormalizeAttributeValue(target) = "" Then Return Nothing
+        Return target
+    End Function
+
+    Private Function relativateImagePath(ByVal path As String) As String
+        Return New HTML_BaseElement With {.BaseURL = _baseUrl}.MakeRelativeUrl(path)
+    End Function
+
+    Private Function FromWin32(ByVal win32Color As Integer) As Color
+        Return ColorTranslator.FromWin32(win32Color)
+    End Function
+
+    Private Function NoClosingTag(ByVal tagName As String) As Boolean
+        Return Array.IndexOf(New String() {"area", "base", "br", "col", "embed", "hr", "img", "input", "link", "meta", "param"}, tagName.ToLower) >= 0
+    End Function
+
+    Private Function IsInlineTag(ByVal tagName As String) As Boolean
+        Return Array.IndexOf(New String() {"a", "abbr", "b", "big", "br", "cite", "code", "em", "font", "i", "img", "input", "label", "s", "small", "span", "strike", "strong", "sub", "sup", "u"}, tagName.ToLower) >= 0
+    End Function
+
+    Private Function IsSimpleBlockTag(ByVal tagName As String) As Boolean
+        Return Array.IndexOf(New String() {"p", "div", "h1", "h2", "h3", "h4", "h5", "h6", "pre", "address", "blockquote"}, tagName.ToLower) >= 0
+    End Function
+
+    Private Function IsTableElement(ByVal tagName As String) As Boolean
+        Return Array.IndexOf(New String() {"table", "caption", "thead", "tbody", "tfoot", "tr", "td", "th"}, tagName.ToLower) >= 0
+    End Function
+
+    Private Sub OnBrowserGotFocus(ByVal sender As Object, ByVal e As EventArgs)
+        _focusLeft = False
+    End Sub
+
+    ''' <summary>
+    ''' Once the editing document has loaded, a link clicked in it does not navigate away.
+    ''' </summary>
+    Private Sub OnBrowserNavigating(ByVal sender As Object, ByVal e As WebBrowserNavigatingEventArgs)
+        If _navigatedOnce Then e.Cancel = True
+    End Sub
+
 End Class
 End Namespace

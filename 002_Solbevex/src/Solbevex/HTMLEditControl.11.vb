@@ -7,6 +7,8 @@ Namespace Solbevex
 Partial Public Class HTMLEditControl
     Inherits UserControl
 
+    Public Event CurrentSelectionInfoUpdated As CurrentSelectionInfoUpdatedEventHandler
+
     Private _baseUrl As String
     Private _convertUrls As Boolean
     Private _editingEnabled As Boolean
@@ -62,7 +64,7 @@ Partial Public Class HTMLEditControl
                 Dim sel As HtmlElement
                 If _currentElement.TagName.ToLower = "div" Then
                     sel = _currentElement
-                    sel.Style = MySetValue(sel.Style, "BACKGROUND-COLOR", newBGColor)
+                    sel.Style = ChangeSelector(sel.Style, "BACKGROUND-COLOR", newBGColor)
                 Else
                     sel = _browser.Document.CreateElement("div")
                     sel.InnerHtml = _currentElement.InnerHtml
@@ -269,6 +271,236 @@ L4:
     End Sub
 
 #End Region
+
+#Region "Properties"
+    Private _isDirty As Boolean
+    Private _cssText As String
+
+    ''' <summary>
+    ''' Set by every edit; the host clears it after saving.
+    ''' </summary>
+    <System.ComponentModel.Browsable(False)>
+    Public Property IsDirty() As Boolean
+        Get
+            Return _isDirty
+        End Get
+        Set(ByVal value As Boolean)
+            _isDirty = value
+        End Set
+    End Property
+
+    Public Property BaseURL() As String
+        Get
+            Return _baseUrl
+        End Get
+        Set(ByVal value As String)
+            _baseUrl = value
+        End Set
+    End Property
+
+    Public Property CleanMSWordHTMLOnPaste() As Boolean
+        Get
+            Return _cleanPastedHtml
+        End Get
+        Set(ByVal value As Boolean)
+            _cleanPastedHtml = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' A style sheet added to the document; kept until the document exists.
+    ''' </summary>
+    Public Property CSSText() As String
+        Get
+            Return _cssText
+        End Get
+        Set(ByVal value As String)
+            _cssText = value
+            ApplyCSSText()
+        End Set
+    End Property
+
+    Private Sub ApplyCSSText()
+        If _cssText = "" OrElse _browser Is Nothing OrElse _browser.Document Is Nothing Then Exit Sub
+        Try
+            CObj(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2)).createStyleSheet().cssText = _cssText
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The document's HTML: the code-view text while code view shows, else the browser's document,
+    ''' or the stored HTML while there is no document yet.
+    ''' </summary>
+    <System.ComponentModel.Browsable(False)>
+    Public Property DocumentHTML() As String
+        Get
+            If _codeViewActive Then Return RichTextBox1.Text
+            If _browser IsNot Nothing AndAlso _browser.Document IsNot Nothing AndAlso _browser.Document.Body IsNot Nothing Then
+                Return _browser.Document.Body.Parent.OuterHtml
+            End If
+            Return _initialHtml
+        End Get
+        Set(ByVal value As String)
+            _initialHtml = value
+            If _codeViewActive Then
+                ShowCodeView(value)
+            ElseIf _browser IsNot Nothing AndAlso _browser.Document IsNot Nothing AndAlso _navigatedOnce Then
+                Try
+                    Dim doc As Object = _browser.Document.DomDocument
+                    doc.open()
+                    doc.write(value)
+                    doc.close()
+                    ApplyCSSText()
+                Catch ex As Exception
+                    RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(DocumentHTML), ex.Message))
+                End Try
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The font names the font box offers; Nothing keeps the designer's list.
+    ''' </summary>
+    Public Property FontsList() As String()
+        Get
+            Return FontToolStripComboBox.Items.Cast(Of Object).Select(Function(o) CStr(o)).ToArray()
+        End Get
+        Set(ByVal value As String())
+            If value Is Nothing Then Exit Property
+            FontToolStripComboBox.Items.Clear()
+            FontToolStripComboBox.Items.AddRange(value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Names of toolbar items to hide.
+    ''' </summary>
+    Public Property HiddenButtons() As String
+        Get
+            Return _hiddenToolbarItems
+        End Get
+        Set(ByVal value As String)
+            _hiddenToolbarItems = value
+            ApplyToolbarVisibility()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The folder that inserted and pasted images are copied into.
+    ''' </summary>
+    Public Property ImageStorageLocation() As String
+        Get
+            Return _basePath
+        End Get
+        Set(ByVal value As String)
+            _basePath = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Switches between design view and code view.
+    ''' </summary>
+    Public Property InCodeView() As Boolean
+        Get
+            Return _codeViewActive
+        End Get
+        Set(ByVal value As Boolean)
+            If value = _codeViewActive Then Exit Property
+            If value Then
+                Dim html As String = DocumentHTML
+                _codeViewActive = True
+                ShowCodeView(html)
+                RichTextBox1.BringToFront()
+                tsbShowCode.Text = ShowDesignText
+                tsbShowCode.ToolTipText = SavedEndMarker
+            Else
+                Dim html As String = RichTextBox1.Text
+                _codeViewActive = False
+                DocumentHTML = html
+                If _browser IsNot Nothing Then _browser.BringToFront()
+                tsbShowCode.Text = StartMarker
+                tsbShowCode.ToolTipText = SavedStartMarker
+            End If
+            ' In code view only the buttons that work on the source text stay enabled.
+            For Each item As ToolStripItem In ToolStrip1.Items
+                If Not (item Is tsbShowCode OrElse item Is tsbCut OrElse item Is tsbCopy OrElse item Is tsbPaste OrElse item Is tsbUndo OrElse item Is tsbRedo OrElse item Is tsbPrint OrElse item Is tsbInsertSymbol) Then
+                    item.Enabled = Not value
+                End If
+            Next
+        End Set
+    End Property
+
+    Private Sub ShowCodeView(ByVal html As String)
+        RichTextBox1.Rtf = RtfConversion.RtfWriter.ConvertHtmlToRtf(If(html, ""), decoder:=_toolbarMenu)
+    End Sub
+
+    ''' <summary>
+    ''' A language file: captions and tooltips of the toolbar, the context menus and the dialogs.
+    ''' </summary>
+    Public Property LanguageFile() As String
+        Get
+            Return _dialogCaption
+        End Get
+        Set(ByVal value As String)
+            _dialogCaption = value
+            If value = "" Then Exit Property
+            Dim loader As New ToolbarConfig.MenuConfigLoader
+            AddHandler loader.ErrorOccurred, Sub(errSource As String, errDesc As String) RaiseEvent ConfigurationError(Me, New ConfigurationErrorEventArgs(errSource, errDesc))
+            loader.ApplyConfigToEditor(value, Me)
+            loader.ApplyConfigToContextMenu(value, ContextWYSIWYG)
+            loader.ApplyConfigToContextMenu(value, ContextDom)
+        End Set
+    End Property
+
+    <System.ComponentModel.Browsable(False)>
+    Public ReadOnly Property ToolStripItems() As ToolStripItemCollection
+        Get
+            Return ToolStrip1.Items
+        End Get
+    End Property
+
+    Public Property ToolstripImageScalingSize() As Size
+        Get
+            Return ToolStrip1.ImageScalingSize
+        End Get
+        Set(ByVal value As Size)
+            ToolStrip1.ImageScalingSize = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Starts new blocks as paragraphs rather than the engine's default.
+    ''' </summary>
+    Public Property UseParagraphAsDefault() As Boolean
+        Get
+            Return _defaultFormat = "P"
+        End Get
+        Set(ByVal value As Boolean)
+            _defaultFormat = If(value, "P", "")
+        End Set
+    End Property
+
+    <System.ComponentModel.Browsable(False)>
+    Public ReadOnly Property CurrentWindowsFormsElement() As HtmlElement
+        Get
+            Return _currentElement
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The caption of the code-view button while code view shows (a language file sets it).
+    ''' </summary>
+    Friend Property ShowDesignText() As String
+        Get
+            Return EndMarker
+        End Get
+        Set(ByVal value As String)
+            EndMarker = value
+        End Set
+    End Property
+#End Region
+
 
 End Class
 End Namespace

@@ -138,21 +138,21 @@ Partial Public Class HTMLEditControl
     End Function
 
     Private Sub HandleCut(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbCut.Click
-        If ShouldIgnoreEvent(sender) = True Then
+        If CheckLicense(sender) = True Then
             Exit Sub
         End If
         cut_document()
     End Sub
 
     Private Sub HandleCopy(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbCopy.Click
-        If ShouldIgnoreEvent(sender) = True Then
+        If CheckLicense(sender) = True Then
             Exit Sub
         End If
         copy_document()
     End Sub
 
     Private Sub HandlePaste(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbPaste.Click
-        If ShouldIgnoreEvent(sender) = True Then
+        If CheckLicense(sender) = True Then
             Exit Sub
         End If
         paste_document()
@@ -229,7 +229,7 @@ Partial Public Class HTMLEditControl
         On Error GoTo E0
 
         ' While _suppressEvents is set, selection changes in the combo apply no format.
-        If _suppressEvents OrElse ShouldIgnoreEvent(sender) Then Exit Sub
+        If _suppressEvents OrElse CheckLicense(sender) Then Exit Sub
 
         Dim TextRange As mshtml.IHTMLTxtRange
         Dim parentElement As Object

@@ -10,7 +10,7 @@ Partial Public Class HTMLEditControl
     Private _misspelledWord As String
 
     Private Sub OnToolStripItemClicked(sender As Object, e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextDom.ItemClicked
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
 
         Select Case e.ClickedItem.Text
             Case "Cut"
@@ -23,12 +23,12 @@ Partial Public Class HTMLEditControl
     End Sub
 
     Private Sub OnInsertLinkClick(sender As Object, e As System.EventArgs) Handles tsbInsertLink.Click
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         Insert_Link()
     End Sub
 
     Private Sub OnRemoveLinkClick(sender As Object, e As System.EventArgs) Handles tsbRemoveLink.Click
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         Remove_Link()
     End Sub
 
@@ -43,17 +43,17 @@ Partial Public Class HTMLEditControl
 
 #Region "Cut Copy Paste"
     Private Sub OnCutClick(sender As Object, e As System.EventArgs) Handles ContextWYSIWYGCut.Click
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         cut_document()
     End Sub
 
     Private Sub OnCopyClick(sender As Object, e As System.EventArgs) Handles ContextWYSIWYGCopy.Click
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         copy_document()
     End Sub
 
     Private Sub OnPasteClick(sender As Object, e As System.EventArgs) Handles ContextWYSIWYGPaste.Click
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         paste_document()
     End Sub
 
@@ -64,7 +64,7 @@ Partial Public Class HTMLEditControl
     End Sub
 
     Private Sub OnForeColorChanged(sender As Object, e As ColorEventArgs)
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
 
         ' The palette's hex value is applied as a CSS property on the selection. The control is
         ' marked dirty even if the selection was empty.
@@ -74,7 +74,7 @@ Partial Public Class HTMLEditControl
     End Sub
 
     Private Sub OnBackColorChanged(sender As Object, e As ColorEventArgs)
-        If ReadOnly2(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
 
         setPropertyOnSelection("background-color", e._hexColor)
         RefreshCurrentElement()
@@ -179,9 +179,9 @@ Partial Public Class HTMLEditControl
             SpellingSuggestionsToolStripMenuItem.Visible = False
             ' In code view, the items follow the RichTextBox selection and its read-only state.
             ' Only plain text enables Paste here.
-            ContextWYSIWYGCopy.Enabled = DirectCast(RichTextBox1, RichTextBox).SelectedText.Length > 0 And Not RichTextBox1.IsReadOnly()
-            ContextWYSIWYGCut.Enabled = DirectCast(RichTextBox1, RichTextBox).SelectedText.Length > 0 And Not RichTextBox1.IsReadOnly()
-            ContextWYSIWYGPaste.Enabled = Clipboard.ContainsText And Not RichTextBox1.IsReadOnly()
+            ContextWYSIWYGCopy.Enabled = DirectCast(RichTextBox1, RichTextBox).SelectedText.Length > 0 And Not RichTextBox1.Locked
+            ContextWYSIWYGCut.Enabled = DirectCast(RichTextBox1, RichTextBox).SelectedText.Length > 0 And Not RichTextBox1.Locked
+            ContextWYSIWYGPaste.Enabled = Clipboard.ContainsText And Not RichTextBox1.Locked
         End If
 
     End Sub

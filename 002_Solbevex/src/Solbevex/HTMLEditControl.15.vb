@@ -32,17 +32,17 @@ Namespace Solbevex
                 Dim ReplyState As EditAction
                 Dim ReplyText As String
                 ' The speller is created lazily, on first use, with the stored language tag.
-                If GetSpeller() Is Nothing Then
-                    SetSpeller(New SegmentTracker)
-                    GetSpeller().SetLanguageTag(LanguageTag)
+                If GetSegmentTracker() Is Nothing Then
+                    SetSegmentTracker(New SegmentTracker)
+                    GetSegmentTracker().LanguageTag = LanguageTag
                 End If
 
                 Dim SpellErrorType As EditAction
                 ' An empty range returns Nothing and leaves every highlight unchanged.
                 If CObj(TxtRange).text = Nothing Then Exit Function
 
-                GetSpeller().CheckText(CStr(CObj(TxtRange).text), SpellErrorType, Spell)
-                UpdateBusyState(GetSpeller().GetIsBusy())
+                GetSegmentTracker().CheckText(CStr(CObj(TxtRange).text), SpellErrorType, Spell)
+                UpdateBusyState(GetSegmentTracker().IsBusy)
 
                 ' The dialog opens only when ShowDialog is set and an error was found. Otherwise
                 ' SpellCheckHandler receives the result and may answer with ReplyState.
@@ -119,7 +119,7 @@ Namespace Solbevex
                             SpellErrorType = EditAction.None
                             StopNow = True
                         ElseIf MobjSpell.AddToDictionary Then
-                            GetSpeller().AddToDictionary(CStr(CObj(TxtRange).text))
+                            GetSegmentTracker().AddToDictionary(CStr(CObj(TxtRange).text))
                         ElseIf MobjSpell.Change Then
                             ' The return value carries the replacement text.
                             CheckRange = MobjSpell.txtSpellingError.Text
@@ -175,10 +175,10 @@ EndCheckRange:
                 On Error GoTo EndCheckWord
                 Dim Spell As String, ReplyText As String
                 Dim ReplyState As EditAction
-                If GetSpeller() Is Nothing Then
+                If GetSegmentTracker() Is Nothing Then
                     Dim tracker As New SegmentTracker
-                    tracker.SetLanguageTag(LanguageTag)
-                    SetSpeller(tracker)
+                    tracker.LanguageTag = LanguageTag
+                    SetSegmentTracker(tracker)
                 End If
                 ' A control selection has no text to check.
                 If TypeOf CObj(CType(Host.Document.DomDocument, Solbevex.mshtml.IHTMLDocument2)).selection.createRange Is Solbevex.mshtml.IHTMLControlRange Then Exit Sub
@@ -209,8 +209,8 @@ EndCheckRange:
                     MarkupServices.MovePointersToRange(SelectionRange, impStart, impEnd)
 
                     Dim SpellState As EditAction
-                    GetSpeller().CheckText(CStr(CObj(SelectionRange).text), SpellState, Spell)
-                    UpdateBusyState(GetSpeller().GetIsBusy())
+                    GetSegmentTracker().CheckText(CStr(CObj(SelectionRange).text), SpellState, Spell)
+                    UpdateBusyState(GetSegmentTracker().IsBusy)
                     If Not SpellCheckHandler Is Nothing Then
                         SpellCheckHandler.Invoke(NotifyKind.LostFocus, CStr(CObj(SelectionRange).text), SpellState, Spell, ReplyState, ReplyText)
                     End If
@@ -248,6 +248,88 @@ EndCheckRange:
 EndCheckWord:
                 If Not _errorHandler Is Nothing Then _errorHandler.Invoke("Error while checking a word of text", Err.GetException().Message)
             End Sub
+
+            Public Enum EditAction
+                None = 0
+                GetSuggestions = 1
+                Replace = 2
+                Delete = 3
+            End Enum
+
+            Public Enum NotifyKind
+                ResultOnly
+                LostFocus
+                InsertingHTMLAndText
+            End Enum
+
+            Private _segmentTracker As SegmentTracker
+            Private _isBusy As Boolean
+            Friend _toX, _toY, _clickButton As Integer
+
+            Friend Function GetSegmentTracker() As SegmentTracker
+                Return _segmentTracker
+            End Function
+
+            Friend Sub SetSegmentTracker(ByVal tracker As SegmentTracker)
+                _segmentTracker = tracker
+            End Sub
+
+            ''' <summary>
+            ''' Keeps the tracker's busy flag after a check: set while the last word needs a
+            ''' correction.
+            ''' </summary>
+            Friend Sub UpdateBusyState(ByVal busy As Boolean)
+                _isBusy = busy
+            End Sub
+
+            ''' <summary>
+            ''' The word range that the last check at the cursor looked at.
+            ''' </summary>
+            Friend Function GetCurrentWord() As Solbevex.mshtml.IHTMLTxtRange
+                Return _lastRange
+            End Function
+
+            Friend Function CanAddToDictionary() As Boolean
+                Return _isBusy AndAlso _lastRange IsNot Nothing
+            End Function
+
+            <System.Security.SecurityCritical()>
+            <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.LinkDemand, Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)>
+            Friend Sub AddToDictionary(ByVal Word As String)
+                If GetSegmentTracker() Is Nothing Then
+                    SetSegmentTracker(New SegmentTracker)
+                    GetSegmentTracker().LanguageTag = LanguageTag
+                End If
+                GetSegmentTracker().AddToDictionary(Word)
+                _isBusy = False
+            End Sub
+
+            ''' <summary>
+            ''' Checks one range at the cursor, with markup pointers at its two ends.
+            ''' </summary>
+            <System.Security.SecurityCritical()>
+            <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.LinkDemand, Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)>
+            Friend Function CheckTxtRange(ByVal TxtRange As Solbevex.mshtml.IHTMLTxtRange) As String
+                Dim impStart As Solbevex.mshtml.IMarkupPointer, impEnd As Solbevex.mshtml.IMarkupPointer
+                MarkupServices.CreateMarkupPointer(impStart)
+                MarkupServices.CreateMarkupPointer(impEnd)
+                impStart.MoveToContainer(MarkupServices, -1)
+                impEnd.MoveToContainer(MarkupServices, -1)
+                MarkupServices.MovePointersToRange(TxtRange, impStart, impEnd)
+                _lastRange = TxtRange
+                Return CheckRange(TxtRange, impStart, impEnd)
+            End Function
+
+            ''' <summary>
+            ''' Matches a tag name against the list that Array.Exists walks.
+            ''' </summary>
+            Friend Class TagNameFilter
+                Friend _targetWord As String
+
+                Friend Function MatchesTarget(ByVal tagName As String) As Boolean
+                    Return String.Equals(tagName, _targetWord, StringComparison.OrdinalIgnoreCase)
+                End Function
+            End Class
 
         End Class
 

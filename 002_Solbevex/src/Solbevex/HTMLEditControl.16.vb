@@ -32,7 +32,7 @@ Partial Public Class HTMLEditControl
 
             If GetSegmentTracker() Is Nothing Then
                 SetSegmentTracker(New SegmentTracker)
-                GetSegmentTracker().SetLanguageTag(_languageTag)
+                GetSegmentTracker().LanguageTag = _languageTag
             End If
 
 
@@ -103,7 +103,7 @@ Partial Public Class HTMLEditControl
             ' check.
             GetSegmentTracker().CheckText(SelectionRange.text, ResultCode, sResultHTML)
 
-            SetBusy(GetSegmentTracker().GetIsBusy())
+            UpdateBusyState(GetSegmentTracker().IsBusy)
 
             ' The values the callback leaves in ResultCode, UserAction and ResultHTML decide which
             ' branch below runs.

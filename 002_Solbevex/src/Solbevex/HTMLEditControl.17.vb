@@ -210,9 +210,9 @@ ErrHandler:
 
             ' Both walking pointers start at the element's opening edge; testPointer marks its
             ' closing edge and never moves.
-            startPointer.MoveAdjacentToElement(oElement, eAdjacency.START)
-            pEndParent.MoveAdjacentToElement(oElement, eAdjacency.START)
-            testPointer.MoveAdjacentToElement(oElement, eAdjacency.END)
+            startPointer.MoveAdjacentToElement(oElement, ELEM_ADJ.ELEM_ADJ_AfterBegin)
+            pEndParent.MoveAdjacentToElement(oElement, ELEM_ADJ.ELEM_ADJ_AfterBegin)
+            testPointer.MoveAdjacentToElement(oElement, ELEM_ADJ.ELEM_ADJ_BeforeEnd)
 
             pEndParent.IsLeftOf(testPointer, position)
             ' IsLeftOf sets position to 1 while the end pointer is still left of the element end,

@@ -26,7 +26,7 @@ Partial Public Class HTMLEditControl
 
             ' The busy flag is cleared first and set again only when an error needs a correction,
             ' so an input with no errors ends with it cleared.
-            SetIsBusy(False)
+            IsBusy = False
 
             If input <> Nothing Then
                 ' This is only the starting capacity. An 8-character input reserves 80 characters,
@@ -58,10 +58,10 @@ Partial Public Class HTMLEditControl
                             ' This tag is the same resource string that GetAvailableLanguages puts
                             ' first in its list. Choosing it means the UI culture's name is used
                             ' instead.
-                            If GetLanguageTag() = StringResources.StringLookup.XjLScbqW3S(20130) Then
+                            If LanguageTag = StringResources.StringLookup.XjLScbqW3S(20130) Then
                                 _activeChecker = GetChecker(CultureHelpers.CultureHelper.GetUICultureName())
                             Else
-                                _activeChecker = GetChecker(GetLanguageTag())
+                                _activeChecker = GetChecker(LanguageTag)
                             End If
                         End If
                     Catch ex As Exception
@@ -98,16 +98,16 @@ Partial Public Class HTMLEditControl
                         ' earlier error.
                         Select Case spellingError.CorrectionType
                             Case SpellerInterop.CorrectiveAction.Delete
-                                SetIsBusy(True)
+                                IsBusy = True
                                 action = HighlightContext.EditAction.Delete
 
                             Case SpellerInterop.CorrectiveAction.Replace
-                                SetIsBusy(True)
+                                IsBusy = True
                                 action = HighlightContext.EditAction.Replace
                                 replacement = spellingError.Replacement
 
                             Case SpellerInterop.CorrectiveAction.GetSuggestions
-                                SetIsBusy(True)
+                                IsBusy = True
                                 action = HighlightContext.EditAction.GetSuggestions
 
                                 ' The enumerator from the previous error is released before a new
@@ -226,6 +226,26 @@ Partial Public Class HTMLEditControl
     End Class
 
     Partial Friend Class SpellerInterop
+
+        ''' <summary>
+        ''' The Windows spell checker factory's coclass; a new one is the factory itself.
+        ''' </summary>
+        <ComImport()>
+        <Guid("7AB36653-1796-484B-BDFA-E74F1DB7C1DC")>
+        <ClassInterface(ClassInterfaceType.None)>
+        Public Class SpellerCoClass
+        End Class
+
+        ''' <summary>
+        ''' How a spelling error is to be corrected (the API's CORRECTIVE_ACTION).
+        ''' </summary>
+        Public Enum CorrectiveAction
+            None = 0
+            GetSuggestions = 1
+            Replace = 2
+            Delete = 3
+        End Enum
+
 
         ''' <summary>
         ''' Every interface below is a COM vtable binding. Members must stay in native order,

@@ -2,6 +2,7 @@ Namespace Solbevex
 Partial Public Class HTMLEditControl
     Inherits System.Windows.Forms.UserControl
 
+    Private components As System.ComponentModel.IContainer
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents tsbShowCode As System.Windows.Forms.ToolStripButton

@@ -68,7 +68,7 @@ Partial Public Class HTMLEditControl
                             BeginUndoUnit()
                             iObjRange.pasteHTML(objNewElement.InnerHtml)
                             EndUndoUnit()
-                        ElseIf insertWhere = ed_InsertType.ed_InsertOverwriteSelection Then
+                        ElseIf insertWhere = ed_InsertType.ed_InsertReplaceSelection Then
                             BeginUndoUnit()
                             ' The clear sits inside the undo unit, so one undo restores both the
                             ' deleted selection and the paste.
@@ -102,7 +102,7 @@ Partial Public Class HTMLEditControl
                         BeginUndoUnit()
                         iObjCtrlRange.commonParentElement().insertAdjacentHTML("BeforeBegin", objNewElement.InnerHtml)
                         EndUndoUnit()
-                    ElseIf insertWhere = ed_InsertType.ed_InsertOverwriteSelection Then
+                    ElseIf insertWhere = ed_InsertType.ed_InsertReplaceSelection Then
                         BeginUndoUnit()
                         CObj(iHTMLDoc).selection.Clear()
                         ' After the clear, a fresh range is taken from the selection, since the
@@ -260,7 +260,7 @@ Partial Public Class HTMLEditControl
             mrkupServices.CreateMarkupPointer(mrkpStart)
             ' BeforeEnd is the position just inside the closing tag, so a caret at the end of the
             ' element's content counts as after it.
-            mrkpStart.MoveAdjacentToElement(e.DomElement, ELEM_ADJACENCY.ELEM_ADJ_BeforeEnd)
+            mrkpStart.MoveAdjacentToElement(e.DomElement, ELEM_ADJ.ELEM_ADJ_BeforeEnd)
             mrkupServices.CreateMarkupPointer(mrkpCaret)
             doc.GetCaret(mrkup)
             mrkup.MoveMarkupPointerToCaret(mrkpCaret)

@@ -19,7 +19,7 @@ Partial Public Class HTMLEditControl
     Private _refreshTimer As New Timer
     Private _defaultFormat As String = ""
     Private _isEnabled As Object = True
-    Private _borderWidth As Integer = CInt("")
+    Private _borderWidth As Integer = 0
     Private _defaultColor As String = ""
     Private _cleanPastedHtml As Boolean = True
     Private _allowScripts As Boolean = True
@@ -89,11 +89,103 @@ Partial Public Class HTMLEditControl
     End Sub
 
 
+    Public Sub Justify_Left()
+        On Error Resume Next
+        _browser.Document.ExecCommand("JustifyLeft", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Justify_Center()
+        On Error Resume Next
+        _browser.Document.ExecCommand("JustifyCenter", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Justify_Right()
+        On Error Resume Next
+        _browser.Document.ExecCommand("JustifyRight", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Justify_Full()
+        On Error Resume Next
+        _browser.Document.ExecCommand("JustifyFull", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Remove_Formatting()
+        On Error Resume Next
+        _browser.Document.ExecCommand("RemoveFormat", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Subscript_document()
+        On Error Resume Next
+        _browser.Document.ExecCommand("Subscript", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Superscript_document()
+        On Error Resume Next
+        _browser.Document.ExecCommand("Superscript", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Indent_document()
+        On Error Resume Next
+        _browser.Document.ExecCommand("Indent", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    Public Sub Outdent_document()
+        On Error Resume Next
+        _browser.Document.ExecCommand("Outdent", False, Nothing)
+        RefreshCurrentElement()
+        IsDirty = True
+    End Sub
+
+    ''' <summary>
+    ''' Deletes the selection, or the character after the caret.
+    ''' </summary>
+    Private Sub HandleDeleteKey()
+        Try
+            _browser.Document.ExecCommand("Delete", False, Nothing)
+            IsDirty = True
+            RefreshCurrentElement()
+        Catch ex As Exception
+            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(HandleDeleteKey), ex.Message))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes the current element's tag and keeps its content in its place, as one undo step.
+    ''' </summary>
+    Private Sub RemoveParentElement(ByVal sender As Object, ByVal e As EventArgs)
+        If _currentElement Is Nothing OrElse _currentElement.TagName.ToLower = "body" Then Exit Sub
+        Try
+            BeginUndoUnit()
+            _currentElement.OuterHtml = _currentElement.InnerHtml
+            EndUndoUnit()
+            _currentElement = _browser.Document.Body
+            RefreshCurrentElement()
+            IsDirty = True
+        Catch ex As Exception
+            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(RemoveParentElement), ex.Message))
+        End Try
+    End Sub
+
 #Region "Component Designer generated code"
 	Public Sub New()
 		MyBase.New()
 
-        TableOptionsToolStripMenuItem = New PaletteButtons.PaletteDropDownButton()
 
 		InitializeComponent()
 
@@ -289,6 +381,21 @@ Partial Public Class HTMLEditControl
 		' Ignore the error and suppress the displaying of a script-error dialog.
 		e.Handled = True
 	End Sub
+
+    ''' <summary>
+    ''' Sets up the code-view box for editing markup: a fixed-width font, no word wrap, tabs kept.
+    ''' </summary>
+    Friend Class CodeEdit
+        Private _box As RichTextBox
+
+        Friend Sub Initialize(ByVal box As RichTextBox)
+            _box = box
+            _box.Font = New Font(FontFamily.GenericMonospace, 9.0F)
+            _box.WordWrap = False
+            _box.AcceptsTab = True
+            _box.DetectUrls = False
+        End Sub
+    End Class
 
 End Class
 End Namespace

@@ -165,7 +165,7 @@ Setup:
             _isDialogOpen = True
             dlg.ShowDialog(Me)
             _isDialogOpen = False
-            If Not dlg.Cancelled() Then
+            If dlg.OK() Then
 
                 ' All attribute changes made after the dialog closes are grouped so they undo as a
                 ' single step.
@@ -252,7 +252,7 @@ Setup:
             _isDialogOpen = True
             dlg.ShowDialog(Me)
             _isDialogOpen = False
-            If Not dlg.Cancelled() Then
+            If dlg.OK() Then
 
                 BeginUndoUnit()
 

@@ -13,6 +13,8 @@ Namespace Solbevex
     Partial Public Class HTMLEditControl
         Inherits UserControl
 
+        Public Event DocumentLoadComplete As DocumentLoadCompleteEventHandler
+
         Private _focusLeft As Boolean
 
         ' WebBrowser object used by control
@@ -62,11 +64,11 @@ Namespace Solbevex
                 _browser.Document.Body.DetachEventHandler(StringLookup.XjLScbqW3S(29516), AddressOf FocusEditableElement)
                 _browser.Document.Window.DetachEventHandler(StringLookup.XjLScbqW3S(29534), AddressOf OnWindowLostFocus)
                 _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29550), AddressOf HandleKeyUp)
-                _browser.Document.Window.DetachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf TupB30FojA)
+                _browser.Document.Window.DetachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf FocusEditableElement)
 
                 ' The same detach-then-attach order applies to the managed LosingFocus and window
                 ' Error events.
-                RemoveHandler _browser.Document.LosingFocus, AddressOf OVqBYTICJR
+                RemoveHandler _browser.Document.LosingFocus, AddressOf OnFocusLeave
                 RemoveHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf OnHtmlElementError
 
                 _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29302), AddressOf HandleDocumentDoubleClick)
@@ -81,9 +83,9 @@ Namespace Solbevex
                 _browser.Document.Body.AttachEventHandler(StringLookup.XjLScbqW3S(29516), AddressOf FocusEditableElement)
                 _browser.Document.Window.AttachEventHandler(StringLookup.XjLScbqW3S(29534), AddressOf OnWindowLostFocus)
                 _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29550), AddressOf HandleKeyUp)
-                _browser.Document.Window.AttachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf TupB30FojA)
+                _browser.Document.Window.AttachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf FocusEditableElement)
 
-                AddHandler _browser.Document.LosingFocus, AddressOf OVqBYTICJR
+                AddHandler _browser.Document.LosingFocus, AddressOf OnFocusLeave
                 AddHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf OnHtmlElementError
 
                 _browser.AllowWebBrowserDrop = True
@@ -101,9 +103,9 @@ Namespace Solbevex
                 _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(20366), False, _defaultFormat)
                 _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(29588), False, True)
 
-                QHjH8OUC0E()
+                ApplyToolbarVisibility()
 
-                sg5HVZoTkV()
+                RestoreCaretPosition()
 
                 ' A Nothing value also compares equal to "" in Visual Basic, so both an empty and
                 ' an unset _initialHtml skip the assignment.
@@ -379,7 +381,7 @@ Namespace Solbevex
                     element = _browser.Document.GetElementFromPoint(_browser.GetCursorPosition())
 
                     ' Check that element is contained in something else
-                    If element.InnerText = selectedText AndAlso pFXgdnD4Ws(element.Parent.TagName) Then
+                    If element.InnerText = selectedText AndAlso IsKnownTagName(element.Parent.TagName) Then
 
                         ' The cursor move and the removal are grouped into one undo unit.
                         BeginUndoUnit()
@@ -435,7 +437,7 @@ Namespace Solbevex
             ' The search runs only when the runtime version is greater than the lookup value.
             ' Otherwise the last stored handle is returned.
             If System.Environment.Version.CompareTo(New System.Version(StringLookup.XjLScbqW3S(21514))) > 0 Then
-                NativeMethods.tAXjETZE24(CType(handle, IntPtr), New NativeMethods.EnumChildCallback(AddressOf bb), 1)
+                NativeMethods.EnumChildWindows(CType(handle, IntPtr), New NativeMethods.EnumChildCallback(AddressOf FindBrowserChildWindow), 1)
             End If
             ' _foundHandle is never reset. A handle from an earlier search is returned when the
             ' current one finds nothing, and IntPtr.Zero is returned before any match.

@@ -9,8 +9,6 @@ Partial Public Class HTMLEditControl
     Inherits UserControl
 
     Private _highlightState As HighlightContext
-    Private _userInteractionHandler As UserInteractionEventHandler
-    Private _cancellableInteractionHandler As CancellableUserInteractionEventHandler
 
     <SecurityCritical()>
     <SecurityPermission(SecurityAction.LinkDemand, Flags:=SecurityPermissionFlag.UnmanagedCode)>
@@ -31,10 +29,10 @@ Partial Public Class HTMLEditControl
 
         ' The plain handler is always told first. The cancellable handler then gets a chance to
         ' set Cancel before the key is acted on.
-        If Not _userInteractionHandler Is Nothing Then _userInteractionHandler.Invoke(Me, New UserInteractionEventsArgs(ev_KeyDown, pressedKeys))
+        If Not UserInteractionEvent Is Nothing Then UserInteractionEvent.Invoke(Me, New UserInteractionEventsArgs(ev_KeyDown, pressedKeys))
 
         b = New CancellableUserInteractionEventsArgs(ev_KeyDown, Handled, pressedKeys)
-        If Not _cancellableInteractionHandler Is Nothing Then _cancellableInteractionHandler.Invoke(Me, b)
+        If Not CancellableUserInteractionEvent Is Nothing Then CancellableUserInteractionEvent.Invoke(Me, b)
 
         ' In read-only mode every key's default action is cancelled and the method still returns
         ' True.
@@ -104,7 +102,7 @@ Partial Public Class HTMLEditControl
                     ElseIf pressedKeys.Keycode = Keys.P Then
                         ' Printing is left to the host through the "PrintOut" event, and bubbling
                         ' is stopped so the browser does not print.
-                        If Not _userInteractionHandler Is Nothing Then _userInteractionHandler.Invoke(Me, New UserInteractionEventsArgs("PrintOut"))
+                        If Not UserInteractionEvent Is Nothing Then UserInteractionEvent.Invoke(Me, New UserInteractionEventsArgs("PrintOut"))
                         kevent.returnValue = False
                         kevent.cancelBubble = True
                         bMyProcess = False

@@ -27,14 +27,14 @@ Partial Public Class HTMLEditControl
         Dim args As KeyPressEventArgs = clsEvent.GetKeyPressEventArgData(clsEvent.Keycode)
         MyBase.OnKeyPress(args)
         Dim e2 As CancellableUserInteractionEventsArgs
-        Dim eventPre As UserInteractionEventHandler = _userInteractionHandler
+        Dim eventPre As UserInteractionEventHandler = UserInteractionEvent
         If eventPre IsNot Nothing Then
             ' This plain notification fires before the cancellable one, so listeners see every key
             ' press, including ones that get cancelled.
             eventPre(Me, New UserInteractionEventsArgs("T_KeyPress"))
         End If
         e2 = New CancellableUserInteractionEventsArgs("T_KeyPress", bCancel, clsEvent)
-        Dim evUser As CancellableUserInteractionEventHandler = _cancellableInteractionHandler
+        Dim evUser As CancellableUserInteractionEventHandler = CancellableUserInteractionEvent
         If evUser IsNot Nothing Then
             evUser(Me, e2)
         End If
@@ -80,7 +80,7 @@ Partial Public Class HTMLEditControl
         ' returned.
         If Not _suppressEvents2 Then
             RefreshToolbarState()
-            Dim eventPre As UserInteractionEventHandler = _userInteractionHandler
+            Dim eventPre As UserInteractionEventHandler = UserInteractionEvent
             If eventPre IsNot Nothing Then
                 eventPre(Me, New UserInteractionEventsArgs("T_Key"))
             End If
@@ -107,15 +107,15 @@ Partial Public Class HTMLEditControl
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The licence check that every user action passes: every 50th action checks the licence and,
+    ''' where it fails, shows the activation form. True when the form was shown, so the action that
+    ''' asked is skipped.
+    ''' </summary>
     <SecurityCritical()>
     <System.Security.Permissions.SecurityPermission(Security.Permissions.SecurityAction.LinkDemand, Flags:=Security.Permissions.SecurityPermissionFlag.UnmanagedCode)>
-    Private Sub HandleMouseDown(ByVal e As Object, ByVal o As System.EventArgs)
-        Dim bCancel As Boolean
-        Dim objEvent As Object
-        Dim clsEvent As EditorKeys
-        Dim ue As CancellableUserInteractionEventsArgs
-        Dim evUser As CancellableUserInteractionEventHandler
-
+    Private Function CheckLicense(ByVal sender As Object) As Boolean
+        Dim shown As Boolean
         If Not _licenseChecked Then
             ' The licence check runs only when the counter passes 49. The first check comes on the
             ' 51st mouse-down, and after each check another 50 clicks pass before the next one.
@@ -136,6 +136,7 @@ Partial Public Class HTMLEditControl
                         _licenseChecked = True
                     ElseIf md.VerifySignature() And (Not md.MatchesMachine() Or md.IsInvalidKey()) Then
                         Dim usrMsg As Activation.ActivationForm = New Activation.ActivationForm()
+                        shown = True
                         usrMsg.Text = "Set default view folder and file"
                         ' _isDialogOpen is true only while the modal activation form is open.
                         _isDialogOpen = True
@@ -143,6 +144,7 @@ Partial Public Class HTMLEditControl
                         _isDialogOpen = False
                     Else
                         Dim usrMsg As Activation.ActivationForm = New Activation.ActivationForm()
+                        shown = True
                         _isDialogOpen = True
                         usrMsg.ShowDialog(Me)
                         _isDialogOpen = False
@@ -152,6 +154,7 @@ Partial Public Class HTMLEditControl
                         _licenseChecked = True
                     Else
                         Dim usrMsg As Activation.ActivationForm = New Activation.ActivationForm()
+                        shown = True
                         _isDialogOpen = True
                         usrMsg.ShowDialog(Me)
                         _isDialogOpen = False
@@ -160,6 +163,19 @@ Partial Public Class HTMLEditControl
             End If
             _checkCounter += 1
         End If
+        Return shown
+    End Function
+
+    <SecurityCritical()>
+    <System.Security.Permissions.SecurityPermission(Security.Permissions.SecurityAction.LinkDemand, Flags:=Security.Permissions.SecurityPermissionFlag.UnmanagedCode)>
+    Private Sub HandleMouseDown(ByVal e As Object, ByVal o As System.EventArgs)
+        Dim bCancel As Boolean
+        Dim objEvent As Object
+        Dim clsEvent As EditorKeys
+        Dim ue As CancellableUserInteractionEventsArgs
+        Dim evUser As CancellableUserInteractionEventHandler
+
+        CheckLicense(e)
         objEvent = _browser.GetWindowEvent()
         If _isReadOnly Then
             objEvent.ReturnValue = False
@@ -199,7 +215,7 @@ Partial Public Class HTMLEditControl
             Dim index As Int32 = 0
             MyBase.OnMouseDown(New MouseEventArgs( _
                 CType(t, MouseButtons), index, _browser.GetCursorPosition().X, _browser.GetCursorPosition().Y, 0))
-            Dim eventPre As UserInteractionEventHandler = _userInteractionHandler
+            Dim eventPre As UserInteractionEventHandler = UserInteractionEvent
             If eventPre IsNot Nothing Then
                 eventPre(Me, New UserInteractionEventsArgs("T_Mouse"))
             End If
@@ -213,7 +229,7 @@ Partial Public Class HTMLEditControl
 
             End Try
             ue = New CancellableUserInteractionEventsArgs("T_Mouse", bCancel, clsEvent)
-            evUser = _cancellableInteractionHandler
+            evUser = CancellableUserInteractionEvent
             If evUser IsNot Nothing Then
                 evUser(Me, ue)
             End If
@@ -307,7 +323,7 @@ Partial Public Class HTMLEditControl
             htmlDoc = CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2)
             d = CType(_browser.Document.DomDocument, mshtml.IDisplayServices)
             d.GetCaret(c)
-            Dim pX As CaretPosition
+            Dim pX As mshtml.CaretPosition
             Dim myVisible As Integer = 0
             c.IsVisible(myVisible)
             ' If the caret is hidden or the lookup fails, the result is an empty Point at (0,0).

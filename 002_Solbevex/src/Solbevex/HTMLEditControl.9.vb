@@ -7,7 +7,6 @@ Partial Public Class HTMLEditControl
     Inherits System.Windows.Forms.UserControl
 
 #Region "Variable Declarations"
-    Private _operationErrorHandler As OperationErrorEventHandler
 #End Region ' Variable Declarations
 
 #Region ""
@@ -100,7 +99,7 @@ Partial Public Class HTMLEditControl
         CurrentCaret.MoveMarkupPointerToCaret(BegSelectMarkup)
 
         'Anchor it adjacent to the start of the good range
-        CurrentCaret.MoveCaretToPointer(SelectAnchor, -1, CaretMoveMode.CARET_DIRECTION_SAME)       'Move the caret
+        CurrentCaret.MoveCaretToPointer(SelectAnchor, -1, mshtml.CARET_DIRECTION.CARET_DIRECTION_SAME)       'Move the caret
         CurrentCaret.Show(-1)
         _currentElement = e
         UpdateToolDom()
@@ -203,12 +202,12 @@ HandleError:
             Dim CancelArgs As CancellableUserInteractionEventsArgs
             'Pass on the mouseup event to the base control
             MyBase.OnMouseUp(New MouseEventArgs(CType(button, MouseButtons), clicks, _browser.GetCursorPosition.X, _browser.GetCursorPosition.Y, 0))
-            If _userInteractionHandler IsNot Nothing Then
-                _userInteractionHandler.Invoke(Me, New UserInteractionEventsArgs(USER_PREVIEWCLICK))
+            If UserInteractionEvent IsNot Nothing Then
+                UserInteractionEvent.Invoke(Me, New UserInteractionEventsArgs(USER_PREVIEWCLICK))
             End If
             CancelArgs = New CancellableUserInteractionEventsArgs(USER_PREVIEWCLICK, Kc, KeyPressed)
-            If _cancellableInteractionHandler IsNot Nothing Then
-                _cancellableInteractionHandler.Invoke(Me, CancelArgs)
+            If CancellableUserInteractionEvent IsNot Nothing Then
+                CancellableUserInteractionEvent.Invoke(Me, CancelArgs)
             End If
             Try
                 ' The link check and the launch share one Try; if either fails, the click goes on
@@ -243,8 +242,8 @@ HandleError:
                     GoTo ReleaseEvent
                 End If
             Catch ex As Exception
-                If _operationErrorHandler IsNot Nothing Then
-                    _operationErrorHandler.Invoke(Me, New OperationErrorEventArgs("MoseUp-Event-Handler", ex.Message))
+                If OperationErrorEvent IsNot Nothing Then
+                    OperationErrorEvent.Invoke(Me, New OperationErrorEventArgs("MoseUp-Event-Handler", ex.Message))
                 End If
             End Try
             ' The event object is released here because the exits further down, including Exit
@@ -277,7 +276,7 @@ HandleError:
                     xDisplaySvc.CreateDisplayPointer(CurrentAnchor)
                     CurrentAnchor.PositionMarkupPointer(CurrentStart)
                     CurrentSelection.MoveMarkupPointerToCaret(CurrentStart)
-                    CurrentSelection.MoveCaretToPointer(CurrentAnchor, -1, CaretMoveMode.CARET_DIRECTION_INDETERMINATE)
+                    CurrentSelection.MoveCaretToPointer(CurrentAnchor, -1, mshtml.CARET_DIRECTION.CARET_DIRECTION_INDETERMINATE)
                     CurrentSelection.Show(-1)
                     TextSel.select()
                     Marshal.ReleaseComObject(TextSel)
@@ -290,8 +289,8 @@ HandleError:
                     Exit Sub
                 End If
             Catch ex As Exception
-                If _operationErrorHandler IsNot Nothing Then
-                    _operationErrorHandler.Invoke(Me, New OperationErrorEventArgs("Moseup_Doc.selection.createRange:htmlText", ex.Message))
+                If OperationErrorEvent IsNot Nothing Then
+                    OperationErrorEvent.Invoke(Me, New OperationErrorEventArgs("Moseup_Doc.selection.createRange:htmlText", ex.Message))
                 End If
             End Try
 
@@ -374,8 +373,8 @@ HandleError:
                         PlaceCaretAdjacentTo(SrcElement, ELEM_ADJ.ELEM_ADJ_BeforeEnd)
                     End If
                 Catch ex As Exception
-                    If _operationErrorHandler IsNot Nothing Then
-                        _operationErrorHandler.Invoke(Me, New OperationErrorEventArgs("SeelctEnd:Document.Body.Children:count:innerhtml", ex.Message))
+                    If OperationErrorEvent IsNot Nothing Then
+                        OperationErrorEvent.Invoke(Me, New OperationErrorEventArgs("SeelctEnd:Document.Body.Children:count:innerhtml", ex.Message))
                     End If
                 End Try
             End If

@@ -83,8 +83,8 @@ Partial Public Class HTMLEditControl
         Me.SpellingSuggestionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Spelling_NoSuggestionsToolstripMeniItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.toolDOM = New System.Windows.Forms.ToolStrip()
-        Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton()
-        Me.ToolStripButton2 = New System.Windows.Forms.ToolStripButton()
+        Me.ExtraButtonOne = New System.Windows.Forms.ToolStripButton()
+        Me.ExtraButtonTwo = New System.Windows.Forms.ToolStripButton()
         Me.ContextDom = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.DeleteTagToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CSSClassToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -348,7 +348,7 @@ Partial Public Class HTMLEditControl
         '
         'tsbForeColor
         '
-        Me.tsbForeColor.InitialPalette = bR7U1wQPjWio66srsp.PaletteKind.Foreground
+        Me.tsbForeColor.InitialPalette = Palettes.PaletteKind.Foreground
         Me.tsbForeColor.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.tsbForeColor.Image = Global.My.Resources.Resources.ForegroundColor_16x
         Me.tsbForeColor.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -363,7 +363,7 @@ Partial Public Class HTMLEditControl
         '
         'tsbBackColor
         '
-        Me.tsbBackColor.InitialPalette = bR7U1wQPjWio66srsp.PaletteKind.Foreground
+        Me.tsbBackColor.InitialPalette = Palettes.PaletteKind.Foreground
         Me.tsbBackColor.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.tsbBackColor.Image = Global.My.Resources.Resources.BackgroundColor_16x
         Me.tsbBackColor.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -779,21 +779,21 @@ Partial Public Class HTMLEditControl
         Me.toolDOM.TabIndex = 0
         Me.toolDOM.Text = "toolDOM"
         '
-        'ToolStripButton1
+        'ExtraButtonOne
         '
-        Me.ToolStripButton1.Margin = New System.Windows.Forms.Padding(2)
-        Me.ToolStripButton1.Name = "ToolStripButton1"
-        Me.ToolStripButton1.Size = New System.Drawing.Size(85, 19)
-        Me.ToolStripButton1.Text = "ToolStripButton1"
-        Me.ToolStripButton1.ToolTipText = "ToolStripButton1"
+        Me.ExtraButtonOne.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtraButtonOne.Name = "ExtraButtonOne"
+        Me.ExtraButtonOne.Size = New System.Drawing.Size(85, 19)
+        Me.ExtraButtonOne.Text = "ExtraButtonOne"
+        Me.ExtraButtonOne.ToolTipText = "ExtraButtonOne"
         '
-        'ToolStripButton2
+        'ExtraButtonTwo
         '
-        Me.ToolStripButton2.Margin = New System.Windows.Forms.Padding(2)
-        Me.ToolStripButton2.Name = "object_ee01ba73_ef37_400c_b843_8531ff2fa2b4"
-        Me.ToolStripButton2.Size = New System.Drawing.Size(85, 19)
-        Me.ToolStripButton2.Text = "ToolStripButton1"
-        Me.ToolStripButton2.ToolTipText = "ToolStripButton1"
+        Me.ExtraButtonTwo.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtraButtonTwo.Name = "object_ee01ba73_ef37_400c_b843_8531ff2fa2b4"
+        Me.ExtraButtonTwo.Size = New System.Drawing.Size(85, 19)
+        Me.ExtraButtonTwo.Text = "ExtraButtonOne"
+        Me.ExtraButtonTwo.ToolTipText = "ExtraButtonOne"
         '
         'ContextDom
         '

@@ -28,7 +28,7 @@ Namespace Solbevex
             ' value read back from args stops the cut; the local cancel starts False.
             RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(NameOf(cut_document)))
             Dim args As New CancellableUserInteractionEventsArgs(NameOf(cut_document), cancel, Nothing)
-            RaiseEvent UserInteractionCancellable(Me, args)
+            RaiseEvent CancellableUserInteraction(Me, args)
             If args.Cancel Then Return
             If Not _codeViewActive Then
 
@@ -67,7 +67,7 @@ errorHandler:
             On Error GoTo errorHandler
             RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(NameOf(copy_document)))
             Dim args As New CancellableUserInteractionEventsArgs(NameOf(copy_document), cancel, Nothing)
-            RaiseEvent UserInteractionCancellable(Me, args)
+            RaiseEvent CancellableUserInteraction(Me, args)
             If args.Cancel Then Return
             If Not _codeViewActive Then
                 If Not PropertyGrid1.ContainsFocus Then
@@ -121,7 +121,7 @@ errorHandler:
 
             RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(NameOf(paste_document)))
             Dim args As New CancellableUserInteractionEventsArgs(NameOf(paste_document), cancel, Nothing)
-            RaiseEvent UserInteractionCancellable(Me, args)
+            RaiseEvent CancellableUserInteraction(Me, args)
             If args.Cancel Then Return
             If Not _codeViewActive Then
 
@@ -153,7 +153,7 @@ errorHandler:
 
                         Clipboard.GetImage().Save(tempPath, ImageFormat.Png)
                         tempElement = InsertHTMLElement("img")
-                        tempElement.SetAttribute("src", "file://" & AddEscapeCharacters(tempPath.Replace("\", "/")))
+                        tempElement.SetAttribute("src", "file://" & EscapeFilePath(tempPath.Replace("\", "/")))
 
                     ElseIf Clipboard.ContainsFileDropList AndAlso ContainsSupportedFile(Clipboard.GetFileDropList) Then
                         Dim fileDropList As Specialized.StringCollection = Clipboard.GetFileDropList()
@@ -162,7 +162,7 @@ errorHandler:
                             Dim dropImage As String = FDPicEnum.Current
                             If HasSupportedExtension(dropImage) Then
                                 tempElement = InsertHTMLElement("img")
-                                tempElement.SetAttribute("src", "file://" & AddEscapeCharacters(dropImage.Replace("\", "/")))
+                                tempElement.SetAttribute("src", "file://" & EscapeFilePath(dropImage.Replace("\", "/")))
                             End If
                         Loop
 

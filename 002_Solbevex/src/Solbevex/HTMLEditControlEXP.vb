@@ -9,7 +9,7 @@ Partial Public Class HTMLEditControl
         ' Any failing statement here is skipped and execution moves on, so the font reset and the
         ' context menu still run even when the property editor cannot be set up.
         On Error Resume Next
-        If PreventLoop(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         ' Each path item carries its HtmlElement in Tag, and that element becomes the current one.
         _currentElement = e.ClickedItem.Tag
 
@@ -53,7 +53,7 @@ Partial Public Class HTMLEditControl
                         ' When URL conversion is on, the link attribute is rewritten through
                         ' MakeRelativeUrl before the wrapper binds to it, so the grid shows the
                         ' converted value.
-                        _currentElement.SetAttribute(StringResources.StringLookup.GetString(13030), MakeRelativeUrl(CStr(CallByName(_currentElement.DomElement, StringResources.StringLookup.GetString(30582), CallType.Get, StringResources.StringLookup.GetString(13030), 0))))
+                        _currentElement.SetAttribute(StringResources.StringLookup.GetString(13030), HI.MakeRelativeUrl(CStr(CallByName(_currentElement.DomElement, StringResources.StringLookup.GetString(30582), CallType.Get, StringResources.StringLookup.GetString(13030), 0))))
                     End If
                     HI.HTMLElement = _currentElement
                     PropertyGrid1.SelectedObject = HI
@@ -80,14 +80,14 @@ Partial Public Class HTMLEditControl
     End Sub
 
     Private Sub ApplyMenuSetting(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
-        If PreventLoop(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         setPropertyOnSelection("APPLY_ATTRIBUTES", CStr(e.ClickedItem.Tag))
         RefreshCurrentElement()
         IsDirty = True
     End Sub
 
     Private Sub ApplyMenuStyle(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
-        If PreventLoop(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         setPropertyOnSelection("APPLY_IMGRULES", CStr(e.ClickedItem.Tag))
         RefreshCurrentElement()
         IsDirty = True
@@ -95,7 +95,7 @@ Partial Public Class HTMLEditControl
 
 
     Private Sub OnInsertImageClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles InsertImageToolStripButton.Click
-        If PreventLoop(sender) Then Exit Sub
+        If CheckLicense(sender) Then Exit Sub
         Insert_Image()
     End Sub
 

@@ -28,7 +28,7 @@ Namespace Solbevex
 
             Dim returnValue As Boolean
 
-            Dim objFrmImage As ImageDialog = New ImageDialog(_dialogCaption)
+            Dim objFrmImage As frmImgProperties = New frmImgProperties(_dialogCaption)
             AddHandler objFrmImage.ConfigurationError, AddressOf OnConfigurationError
 
             Dim objStyle As CookieStrings.KeyValueStore
@@ -47,32 +47,32 @@ Namespace Solbevex
                 ' no unit.
                 If Not objStyle.GetValue(StringLookup.GetString(13532)) Is Nothing Then
                     If Regex.Match(objStyle.GetValue(StringLookup.GetString(13532)), StringLookup.GetString(30620), RegexOptions.IgnoreCase).Value.ToLower = StringLookup.GetString(8276) Then
-                        objFrmImage.cboHeight.Text = StringLookup.GetString(8276)
+                        objFrmImage.txtHeight.Text = StringLookup.GetString(8276)
                         objFrmImage.cboHeightUnits.Enabled = False
                     Else
-                        objFrmImage.cboHeight.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13532)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
+                        objFrmImage.txtHeight.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13532)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
                         objFrmImage.cboHeightUnits.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13532)), StringLookup.GetString(30652), RegexOptions.IgnoreCase).Value
                     End If
                 Else
                     ' The attribute form is a bare number, so the unit box is set to a fixed
                     ' default unit and is not parsed from the value.
                     If Not e.GetAttribute(StringLookup.GetString(13532)) = "" Then
-                        objFrmImage.cboHeight.Text = Regex.Match(e.GetAttribute(StringLookup.GetString(13532)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
+                        objFrmImage.txtHeight.Text = Regex.Match(e.GetAttribute(StringLookup.GetString(13532)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
                         objFrmImage.cboHeightUnits.Text = StringLookup.GetString(8156)
                     End If
                 End If
 
                 If Not objStyle.GetValue(StringLookup.GetString(13518)) Is Nothing Then
                     If Regex.Match(objStyle.GetValue(StringLookup.GetString(13518)), StringLookup.GetString(30620), RegexOptions.IgnoreCase).Value.ToLower = StringLookup.GetString(8276) Then
-                        objFrmImage.cboWidth.Text = StringLookup.GetString(8276)
+                        objFrmImage.txtWidth.Text = StringLookup.GetString(8276)
                         objFrmImage.cboWidthUnits.Enabled = False
                     Else
-                        objFrmImage.cboWidth.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13518)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
+                        objFrmImage.txtWidth.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13518)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
                         objFrmImage.cboWidthUnits.Text = Regex.Match(objStyle.GetValue(StringLookup.GetString(13518)), StringLookup.GetString(30652), RegexOptions.IgnoreCase).Value
                     End If
                 Else
                     If Not e.GetAttribute(StringLookup.GetString(13518)) = "" Then
-                        objFrmImage.cboWidth.Text = Regex.Match(e.GetAttribute(StringLookup.GetString(13518)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
+                        objFrmImage.txtWidth.Text = Regex.Match(e.GetAttribute(StringLookup.GetString(13518)), StringLookup.GetString(30642), RegexOptions.IgnoreCase).Value
                         objFrmImage.cboWidthUnits.Text = StringLookup.GetString(8156)
                     End If
                 End If
@@ -105,7 +105,7 @@ Namespace Solbevex
             objFrmImage.ShowDialog(CType(Me, IWin32Window))
             _isDialogOpen = False
 
-            If Not objFrmImage.IsCancelled() Then
+            If Not objFrmImage.UserCancelled Then
                 Try
                     ' A fresh element is built rather than editing the old one in place.
                     ' Attributes not set below are dropped, except the one saved in safeClasses.
@@ -113,18 +113,18 @@ Namespace Solbevex
 
                     If objFrmImage.txtAltText.Text <> "" Then eNeu.SetAttribute(StringLookup.GetString(13446), objFrmImage.txtAltText.Text)
                     If objFrmImage.txtBorder.Text <> "" Then eNeu.SetAttribute(StringLookup.GetString(13548), objFrmImage.txtBorder.Text)
-                    If objFrmImage.cboHeight.Text <> "" Then
-                        If objFrmImage.cboHeight.Text = StringLookup.GetString(8276) Then
+                    If objFrmImage.txtHeight.Text <> "" Then
+                        If objFrmImage.txtHeight.Text = StringLookup.GetString(8276) Then
                             objStyle.SetKey(StringLookup.GetString(13532), StringLookup.GetString(8276))
                         Else
-                            objStyle.SetKey(StringLookup.GetString(13532), objFrmImage.cboHeight.Text & objFrmImage.cboHeightUnits.Text)
+                            objStyle.SetKey(StringLookup.GetString(13532), objFrmImage.txtHeight.Text & objFrmImage.cboHeightUnits.Text)
                         End If
                     End If
-                    If objFrmImage.cboWidth.Text <> "" Then
-                        If objFrmImage.cboWidth.Text = StringLookup.GetString(8276) Then
+                    If objFrmImage.txtWidth.Text <> "" Then
+                        If objFrmImage.txtWidth.Text = StringLookup.GetString(8276) Then
                             objStyle.SetKey(StringLookup.GetString(13518), StringLookup.GetString(8276))
                         Else
-                            objStyle.SetKey(StringLookup.GetString(13518), objFrmImage.cboWidth.Text & objFrmImage.cboWidthUnits.Text)
+                            objStyle.SetKey(StringLookup.GetString(13518), objFrmImage.txtWidth.Text & objFrmImage.cboWidthUnits.Text)
                         End If
                     End If
                     ' In VB an empty string equals vbNullString, so an empty attribute is not
@@ -286,7 +286,7 @@ Namespace Solbevex
             ' _suppressEvents is set while the control updates the combos itself, so those updates
             ' are not applied back to the document.
             If _suppressEvents = False Then
-                If setCharacterFormattingProperty(sender) = False Then
+                If CheckLicense(sender) = False Then
                     setFontNameOnSelection(FontToolStripComboBox.Text)
                     _browser.Document.Body.Focus()
                     RefreshCurrentElement()
@@ -303,7 +303,7 @@ Namespace Solbevex
         Private Sub OnFontSizeChanged(sender As Object, e As EventArgs) Handles FontSizeComboBox.SelectedIndexChanged, FontSizeComboBox.TextUpdate
 
             If _suppressEvents = False Then
-                If setCharacterFormattingProperty(sender) = False Then
+                If CheckLicense(sender) = False Then
                     setFontSizeOnSelection(FontSizeComboBox.Text)
                     _browser.Document.Body.Focus()
                     RefreshCurrentElement()
@@ -376,7 +376,7 @@ Namespace Solbevex
 
         Private Sub OnInsertTable(ByVal sender As System.Object, ByVal e As GridSelection.CellSelectedEventArgs)
 
-            If Not setCharacterFormattingProperty(sender) Then
+            If Not CheckLicense(sender) Then
 
                 ' If InsertTable returns Nothing, the next access throws and the catch leaves
                 ' IsDirty unchanged.

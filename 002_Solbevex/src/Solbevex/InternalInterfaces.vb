@@ -84,45 +84,5 @@ Namespace Solbevex
     End Interface
 
 
-    <System.Runtime.InteropServices.ComImportAttribute(), _
-System.Runtime.InteropServices.GuidAttribute("3050f604-98b5-11cf-bb82-00aa00bdce0b"), _
-System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown), _
-System.Runtime.InteropServices.ComVisibleAttribute(True)> _
-Interface IHTMLCaret
-        ''' <summary>
-        ''' Values 0 to 3 follow declaration order and go straight to the engine, so the order must
-        ''' not change.
-        ''' </summary>
-        Enum CARET_DIRECTION
-            CARET_DIRECTION_INDETERMINATE
-            CARET_DIRECTION_SAME
-            CARET_DIRECTION_BACKWARD
-            CARET_DIRECTION_FORWARD
-        End Enum
-
-        Structure tagPOINT
-            Dim X As Long
-            Dim Y As Long
-        End Structure
-
-        Sub MoveCaretToPointer(ByVal pDispPointer As IDisplayPointer, ByVal fScrollIntoView As Boolean, ByVal eDir As CARET_DIRECTION)
-        Sub MoveCaretToPointerEx(ByVal pDispPointer As IDisplayPointer, ByVal fVisible As Boolean, ByVal fScrollIntoView As Boolean, ByVal eDir As CARET_DIRECTION)
-        Sub MoveMarkupPointerToCaret(ByVal pIMarkupPointer As IMarkupPointer)
-        Sub MoveDisplayPointerToCaret(ByVal pDispPointer As IDisplayPointer)
-        Sub IsVisible(ByRef pIsVisible As Boolean)
-        Sub Show(ByVal fScrollIntoView As Boolean)
-        Sub Hide()
-        ''' <summary>
-        ''' LPWStr passes a null-terminated UTF-16 buffer, and the length goes separately in lLen.
-        ''' </summary>
-        Sub InsertText(<MarshalAs(UnmanagedType.LPWStr)> ByVal pText As String, ByVal lLen As Integer)
-        Sub ScrollIntoView()
-        ''' <summary>
-        ''' pPoint is ByRef so the engine writes the location back into the caller's structure.
-        ''' </summary>
-        Sub GetLocation(ByRef pPoint As tagPOINT, ByVal fTranslate As Boolean)
-        Sub GetCaretDirection(ByRef peDir As CARET_DIRECTION)
-        Sub SetCaretDirection(ByVal eDir As CARET_DIRECTION)
-    End Interface
 
 End Namespace

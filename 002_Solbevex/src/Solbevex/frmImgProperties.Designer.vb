@@ -26,6 +26,8 @@ Partial Class frmImgProperties
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.txtHeight = New System.Windows.Forms.TextBox
         Me.txtWidth = New System.Windows.Forms.TextBox
+        Me.cboHeightUnits = New System.Windows.Forms.ComboBox
+        Me.cboWidthUnits = New System.Windows.Forms.ComboBox
         Me.lblHeight = New System.Windows.Forms.Label
         Me.lblWidth = New System.Windows.Forms.Label
         Me.chkConstrainProportions = New System.Windows.Forms.CheckBox
@@ -67,6 +69,8 @@ Partial Class frmImgProperties
         '
         Me.GroupBox1.Controls.Add(Me.txtHeight)
         Me.GroupBox1.Controls.Add(Me.txtWidth)
+        Me.GroupBox1.Controls.Add(Me.cboHeightUnits)
+        Me.GroupBox1.Controls.Add(Me.cboWidthUnits)
         Me.GroupBox1.Controls.Add(Me.lblHeight)
         Me.GroupBox1.Controls.Add(Me.lblWidth)
         Me.GroupBox1.Controls.Add(Me.chkConstrainProportions)
@@ -90,6 +94,20 @@ Partial Class frmImgProperties
         Me.txtWidth.Name = "txtWidth"
         Me.txtWidth.Size = New System.Drawing.Size(80, 20)
         Me.txtWidth.TabIndex = 0
+        '
+        'cboHeightUnits
+        '
+        Me.cboHeightUnits.Items.AddRange(New Object() {"px", "%"})
+        Me.cboHeightUnits.Location = New System.Drawing.Point(294, 17)
+        Me.cboHeightUnits.Name = "cboHeightUnits"
+        Me.cboHeightUnits.Size = New System.Drawing.Size(40, 21)
+        '
+        'cboWidthUnits
+        '
+        Me.cboWidthUnits.Items.AddRange(New Object() {"px", "%"})
+        Me.cboWidthUnits.Location = New System.Drawing.Point(136, 17)
+        Me.cboWidthUnits.Name = "cboWidthUnits"
+        Me.cboWidthUnits.Size = New System.Drawing.Size(40, 21)
         '
         'lblHeight
         '
@@ -249,6 +267,8 @@ Partial Class frmImgProperties
     Friend WithEvents lblAlign As System.Windows.Forms.Label
     Friend WithEvents txtWidth As System.Windows.Forms.TextBox
     Friend WithEvents txtHeight As System.Windows.Forms.TextBox
+    Friend WithEvents cboHeightUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents cboWidthUnits As System.Windows.Forms.ComboBox
     Friend WithEvents cmdReset As System.Windows.Forms.Button
     Friend WithEvents chkConstrainProportions As System.Windows.Forms.CheckBox
     Friend WithEvents txtBorder As System.Windows.Forms.TextBox

@@ -1,0 +1,9 @@
+Namespace ListStyles
+    ''' <summary>
+    ''' Which icon strip a ListStyleDropDown shows: the numbering styles or the bullet styles.
+    ''' </summary>
+    Friend Enum ListStyle2
+        ListDropDown
+        BulletDropDown
+    End Enum
+End Namespace
