@@ -1,8 +1,8 @@
 Namespace RtfHighlighting
 
     ''' <summary>
-    ''' Walks RTF text and marks markup characters with span markers by class (element, attribute,
-    ''' chars, value), escaping non-ASCII characters and braces.
+    ''' Walks RTF text and colours markup characters by class (element, attribute, chars, value) with
+    ''' the colour table's \cf switches, escaping non-ASCII characters, backslashes and braces.
     ''' </summary>
     Friend NotInheritable Class RtfHighlighter
 #Region " Public Methods "
@@ -17,10 +17,10 @@ Namespace RtfHighlighting
         End Sub
 
         ''' <summary>
-        ''' Uses "Black" as the color scheme written after the header.
+        ''' Uses a colour table of blue elements, red attributes, green comments and purple values.
         ''' </summary>
         Friend Function Process(ByVal text As String) As String
-            Return RtfHighlighter.Process(text, "Black")
+            Return RtfHighlighter.Process(text, BuildColorTable(Color.Blue, Color.Red, Color.Green, Color.Green, Color.Purple, Color.Black))
         End Function
 
         ''' <summary>
@@ -65,10 +65,10 @@ Namespace RtfHighlighting
                     ' The length check makes sure all four characters of "<!--" exist before
                     ' indexing them.
                     If text.Length > lastPos + 3 AndAlso p = "!"c AndAlso text(lastPos + 2) = "-"c AndAlso text(lastPos + 3) = "-"c Then
-                        result.Append("<span class=""chars"">").Append(c)
+                        result.Append("\cf4 ").Append(c)
                         stateInComment = True
                     Else
-                        result.Append("<span class=""element"">").Append(c)
+                        result.Append("\cf1 ").Append(c)
 
                         ' "</" is consumed as one token, so its "/" is not read as a self-closing
                         ' marker.
@@ -76,39 +76,39 @@ Namespace RtfHighlighting
                             result.Append(p)
                             lastPos += 1
                         End If
-                        result.Append("</span>")
+                        result.Append("\cf0 ")
                         stateInElement = True
                     End If
                 ElseIf c = ">"c Then
                     ' At least four characters precede any ">" seen inside a comment, so looking
                     ' back two stays in range.
                     If stateInComment AndAlso text(lastPos - 1) = "-"c AndAlso text(lastPos - 2) = "-"c Then
-                        result.Append(c).Append("</span>")
+                        result.Append(c).Append("\cf0 ")
                         stateInComment = False
                     ElseIf Not stateInComment Then
-                        result.Append("<span class=""element"">").Append(c).Append("</span>")
+                        result.Append("\cf1 ").Append(c).Append("\cf0 ")
                         stateInElement = False
                         stateInValue = False
                     Else
-                        result.Append("<span class=""chars"">").Append(c)
+                        result.Append("\cf4 ").Append(c)
                     End If
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso c = "/"c AndAlso p = ">"c Then
-                    result.Append("<span class=""element"">").Append(c).Append(p).Append("</span>")
+                    result.Append("\cf1 ").Append(c).Append(p).Append("\cf0 ")
                     stateInElement = False
                     lastPos += 1
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso Not stateInValue AndAlso c = " "c Then
-                    result.Append(c).Append("<span class=""attribute"">")
+                    result.Append(c).Append("\cf2 ")
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso c = "="c Then
-                    result.Append("<span class=""element"">").Append(c).Append("</span>")
+                    result.Append("\cf1 ").Append(c).Append("\cf0 ")
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso stateInValue AndAlso c = ":"c Then
-                    result.Append("<span class=""value"">").Append(c).Append("</span>")
+                    result.Append("\cf5 ").Append(c).Append("\cf0 ")
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso stateInValue AndAlso c = ";"c Then
-                    result.Append("<span class=""value"">").Append(c).Append("</span>")
+                    result.Append("\cf5 ").Append(c).Append("\cf0 ")
                 ElseIf stateInElement AndAlso Not stateInComment AndAlso (c = """"c OrElse c = "'"c) Then
-                    result.Append("<span class=""element"">").Append(c).Append("</span>")
+                    result.Append("\cf1 ").Append(c).Append("\cf0 ")
                     stateInValue = Not stateInValue
                 ElseIf Not stateInTag AndAlso c = vbLf Then
-                    result.Append(c).Append("<span class=""element"">")
+                    result.Append("\par").Append(c)
                 ElseIf Not stateInTag AndAlso (c = "{"c OrElse c = "}"c) Then
                     result.Append("\"c).Append(c)
                 ElseIf Not stateInTag Then
@@ -129,6 +129,7 @@ Namespace RtfHighlighting
 
             On Error Resume Next
 
+            If c = "\"c Then Return "\\"
             CharBuffer(0) = c
 
             If System.Text.Encoding.UTF8.GetByteCount(CharBuffer, 0, 1) > 1 Then
@@ -139,7 +140,7 @@ Namespace RtfHighlighting
         End Function
 
         ''' <summary>
-        ''' Copies everything before the first "\par" unchanged, then inserts the color scheme.
+        ''' Copies everything before the first "\par" unchanged, then inserts the colour table.
         ''' </summary>
         Private Shared Function WriteHeader(ByVal result As System.Text.StringBuilder, ByVal text As String, ByVal colorScheme As String, ByRef stateInTag As Boolean) As Integer
             stateInTag = True
@@ -147,7 +148,7 @@ Namespace RtfHighlighting
 
             If lastPos <> -1 Then
                 result.Append(text, 0, lastPos)
-                result.Append("\par").Append("?").Append(colorScheme).Append("}")
+                result.Append("{\colortbl ;").Append(colorScheme).Append("}")
                 lastPos = text.IndexOf("}"c, lastPos)
             Else
                 lastPos = text.IndexOf("\par ", System.StringComparison.OrdinalIgnoreCase)
@@ -163,18 +164,18 @@ Namespace RtfHighlighting
                 Else
                     ' Without "\par", scanning starts at 0 and braces in the body are escaped.
                     lastPos = 0
-                    result.Append("{Greek").Append("\par ")
+                    result.Append("{\rtf1\ansi")
                     stateInTag = False
                 End If
 
-                result.Append("{Greek").Append("\par").Append("?").Append(colorScheme).Append("}")
+                result.Append("{\colortbl ;").Append(colorScheme).Append("}")
             End If
 
             Return lastPos
         End Function
 
         ''' <summary>
-        ''' Example: Color.Red gives "\red255\blue0\green0;".
+        ''' Example: Color.Red gives "\red255\green0\blue0;".
         ''' </summary>
         Private Shared Function BuildColorTable(ByVal element As Color, ByVal attribute As Color, ByVal comment As Color, ByVal chars As Color, ByVal values As Color, ByVal style As Color) As String
             Dim result As New System.Text.StringBuilder(("Black").Length)
@@ -189,7 +190,7 @@ Namespace RtfHighlighting
         End Function
 
         Private Shared Sub AppendColor(ByVal colors As System.Text.StringBuilder, ByVal color As Color)
-            colors.Append("\red").Append(color.R).Append("\blue").Append(color.B).Append("\green").Append(color.G).Append(";"c)
+            colors.Append("\red").Append(color.R).Append("\green").Append(color.G).Append("\blue").Append(color.B).Append(";"c)
         End Sub
 
 #End Region
