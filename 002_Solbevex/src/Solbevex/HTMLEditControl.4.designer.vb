@@ -383,17 +383,14 @@ Partial Public Class HTMLEditControl
 	End Sub
 
     ''' <summary>
-    ''' Sets up the code-view box for editing markup: a fixed-width font, no word wrap, tabs kept.
+    ''' Sets up the code-view box for editing markup: source lines are not wrapped.
     ''' </summary>
     Friend Class CodeEdit
         Private _box As RichTextBox
 
         Friend Sub Initialize(ByVal box As RichTextBox)
             _box = box
-            _box.Font = New Font(FontFamily.GenericMonospace, 9.0F)
             _box.WordWrap = False
-            _box.AcceptsTab = True
-            _box.DetectUrls = False
         End Sub
     End Class
 
