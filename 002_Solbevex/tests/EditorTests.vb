@@ -30,4 +30,21 @@ Public Class EditorTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AToolbarClickReachesTheHostAndElementPropertiesShowsOrHidesTheGrid()
+        Using form As New Form(), editor As New HTMLEditControl()
+            form.Controls.Add(editor)
+            form.Show()
+            Dim clicked As New List(Of ToolStripItem)
+            AddHandler editor.CommandsToolbarButtonClicked, Sub(s, e) clicked.Add(e.ClickedItem)
+            editor.tsbElementProperties.PerformClick()
+            Assert.False(editor.PropertyGrid1.Visible)
+            editor.tsbElementProperties.PerformClick()
+            Assert.True(editor.PropertyGrid1.Visible)
+            ' The strip's own notice of a click, which a mouse click raises.
+            GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.ToolStrip1, {New ToolStripItemClickedEventArgs(editor.tsbPrint)})
+            Assert.Equal({editor.tsbPrint}, clicked)
+        End Using
+    End Sub
+
 End Class

@@ -503,7 +503,7 @@ Partial Public Class HTMLEditControl
         Return Array.IndexOf(New String() {"table", "caption", "thead", "tbody", "tfoot", "tr", "td", "th"}, tagName.ToLower) >= 0
     End Function
 
-    Private Sub OnBrowserGotFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowserGotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles RichTextBox1.GotFocus
         _focusLeft = False
     End Sub
 

@@ -11,7 +11,7 @@ Partial Public Class HTMLEditControl
 
     Private _baseUrl As String
     Private _convertUrls As Boolean
-    Private _editingEnabled As Boolean
+    Private _editingEnabled As Boolean = True
 
     <SecurityCritical, SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode:=True)>
     Private Function GetSelectionElementKind() As String

@@ -63,7 +63,7 @@ Partial Public Class HTMLEditControl
         ToolStrip1.Size = FlowLayoutPanel1.Size
     End Sub
 
-    Private Sub OnForeColorChanged(sender As Object, e As ColorEventArgs)
+    Private Sub OnForeColorChanged(sender As Object, e As ColorEventArgs) Handles tsbForeColor.ColorPicked
         If CheckLicense(sender) Then Exit Sub
 
         ' The palette's hex value is applied as a CSS property on the selection. The control is
@@ -73,7 +73,7 @@ Partial Public Class HTMLEditControl
         Me.IsDirty = True
     End Sub
 
-    Private Sub OnBackColorChanged(sender As Object, e As ColorEventArgs)
+    Private Sub OnBackColorChanged(sender As Object, e As ColorEventArgs) Handles tsbBackColor.ColorPicked
         If CheckLicense(sender) Then Exit Sub
 
         setPropertyOnSelection("background-color", e._hexColor)
@@ -410,6 +410,189 @@ Partial Public Class HTMLEditControl
             End Try
 
         End If
+    End Sub
+
+    Private Sub OnInsertColumnAfterClick(sender As Object, e As EventArgs) Handles InsertColumnAfterToolStripMenuItem.Click
+        EditColumn(1, False)
+    End Sub
+
+    Private Sub OnInsertColumnBeforeClick(sender As Object, e As EventArgs) Handles InsertColumnBeforeToolStripMenuItem.Click
+        EditColumn(0, False)
+    End Sub
+
+    Private Sub OnDeleteColumnClick(sender As Object, e As EventArgs) Handles DeleteColumnToolStripMenuItem.Click
+        EditColumn(0, True)
+    End Sub
+
+    Private Sub OnInsertCellAfterClick(sender As Object, e As EventArgs) Handles InsertCellAfterToolStripMenuItem.Click
+        Dim td As HtmlElement = FindLinkAncestor("td")
+        If Not td Is Nothing Then EditTable(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, _browser.Document.CreateElement("td")))
+    End Sub
+
+    Private Sub OnInsertCellBeforeClick(sender As Object, e As EventArgs) Handles InsertCellBeforeToolStripMenuItem.Click
+        Dim td As HtmlElement = FindLinkAncestor("td")
+        If Not td Is Nothing Then EditTable(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeBegin, _browser.Document.CreateElement("td")))
+    End Sub
+
+    Private Sub OnDeleteCellClick(sender As Object, e As EventArgs) Handles DeleteCellToolStripMenuItem.Click
+        Dim td As HtmlElement = FindLinkAncestor("td")
+        If Not td Is Nothing Then EditTable(Sub() td.Parent.DomElement.removeChild(td.DomElement))
+    End Sub
+
+    Private Sub OnDeleteRowClick(sender As Object, e As EventArgs) Handles DeleteRowToolStripMenuItem.Click
+        Dim tr As HtmlElement = FindAncestorByTag("tr")
+        If Not tr Is Nothing Then EditTable(Sub() tr.Parent.DomElement.removeChild(tr.DomElement))
+    End Sub
+
+    ''' <summary>
+    ''' Inserts a cell into every row of the current table at the current cell's index plus
+    ''' offset, or deletes the cell at that index; rows too short for the index are left alone.
+    ''' </summary>
+    Private Sub EditColumn(ByVal offset As Integer, ByVal delete As Boolean)
+        Dim td As HtmlElement = FindLinkAncestor("td")
+        Dim table As HtmlElement = FindAncestorByTag("table")
+        If td Is Nothing OrElse table Is Nothing Then Exit Sub
+        Dim index As Integer = td.DomElement.cellIndex + offset
+        EditTable(Sub()
+                      Dim rows As Object = table.DomElement.rows
+                      For i As Integer = 0 To rows.length - 1
+                          If delete AndAlso index < rows.item(i).cells.length Then
+                              rows.item(i).deleteCell(index)
+                          ElseIf Not delete AndAlso index <= rows.item(i).cells.length Then
+                              rows.item(i).insertCell(index)
+                          End If
+                      Next
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Runs one table change as one undo step; a failure reaches the host as OperationError.
+    ''' </summary>
+    Private Sub EditTable(ByVal change As Action)
+        Try
+            BeginUndoUnit()
+            change()
+            EndUndoUnit()
+            RefreshCurrentElement()
+            IsDirty = True
+        Catch ex As Exception
+            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(EditTable), ex.Message))
+        End Try
+    End Sub
+
+    Private Sub OnTablePropertiesClick(sender As Object, e As EventArgs) Handles TablePropertiesToolStripMenuItem.Click
+        Dim table As HtmlElement = FindAncestorByTag("table")
+        If table Is Nothing OrElse CheckLicense(sender) Then Exit Sub
+        Dim dlg As New frmTableProperties(_dialogCaption)
+        AddHandler dlg.ConfigurationError, AddressOf OnConfigurationError
+        dlg.TableObject = table.DomElement
+        _isDialogOpen = True
+        dlg.ShowDialog(Me)
+        _isDialogOpen = False
+        If Not dlg.UserCancelled Then
+            RefreshCurrentElement()
+            IsDirty = True
+        End If
+        dlg.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Delete Tag never removes body; CSS Class lists the class rules of the document's style
+    ''' sheets, those without an element name and those for the current element's tag.
+    ''' </summary>
+    Private Sub OnContextDomOpening(sender As Object, e As CancelEventArgs) Handles ContextDom.Opening
+        DeleteTagToolStripMenuItem.Enabled = Not _currentElement Is Nothing AndAlso _currentElement.TagName.ToLower <> "body"
+        CSSClassToolStripMenuItem.DropDownItems.Clear()
+        Try
+            Dim sheet As New HTMLStyleSheet
+            Dim sheets As Object = _browser.Document.DomDocument.styleSheets
+            For i As Integer = 0 To sheets.length - 1
+                For j As Integer = 0 To sheets.item(i).rules.length - 1
+                    sheet.Rules.Add(New HTMLStyleSheet.HTMLStyleSheetRule(sheets.item(i).rules.item(j).selectorText))
+                Next
+            Next
+            For Each rule In sheet.ContainsSelectors().Concat(sheet.ContainsSelectors(_currentElement.TagName))
+                CSSClassToolStripMenuItem.DropDownItems.Add(rule.selectorText).Tag = rule._Class
+            Next
+        Catch
+        End Try
+        CSSClassToolStripMenuItem.Enabled = CSSClassToolStripMenuItem.DropDownItems.Count > 0
+    End Sub
+
+    Private Sub OnContextDomOpened(sender As Object, e As EventArgs) Handles ContextDom.Opened
+        _isDialogOpen = True
+    End Sub
+
+    Private Sub OnContextDomClosing(sender As Object, e As ToolStripDropDownClosingEventArgs) Handles ContextDom.Closing
+        _isDialogOpen = False
+        FocusEditableElement(sender, e)
+    End Sub
+
+    Private Sub OnCSSClassItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles CSSClassToolStripMenuItem.DropDownItemClicked
+        ApplyMenuSetting(sender, e)
+    End Sub
+
+    Private Sub OnElementPropertiesClick(sender As Object, e As EventArgs) Handles tsbElementProperties.Click
+        If CheckLicense(sender) Then Exit Sub
+        _editingEnabled = Not _editingEnabled
+        PropertyGrid1.Visible = _editingEnabled
+        tsbElementProperties.Checked = _editingEnabled
+        If _editingEnabled Then UpdateToolDom()
+    End Sub
+
+    ''' <summary>
+    ''' The grid reads the element again when the user comes to edit it.
+    ''' </summary>
+    Private Sub OnPropertyGridEnter(sender As Object, e As EventArgs) Handles PropertyGrid1.Enter
+        PropertyGrid1.Refresh()
+    End Sub
+
+    Private Sub OnPrintPreviewClick(sender As Object, e As EventArgs) Handles tsbPrintPreview.Click
+        If Not CheckLicense(sender) Then print_Preview()
+    End Sub
+
+    ''' <summary>
+    ''' The chosen entity goes in at the cursor, or into the source in code view.
+    ''' </summary>
+    Private Sub OnInsertSymbolClick(sender As Object, e As EventArgs) Handles tsbInsertSymbol.Click
+        If CheckLicense(sender) Then Exit Sub
+        Dim picker As New Viewer.EntityPickerForm(_dialogCaption)
+        AddHandler picker.ErrorOccurred, AddressOf OnConfigurationError
+        _isDialogOpen = True
+        picker.ShowDialog(Me)
+        _isDialogOpen = False
+        If Not picker.IsCancelled() AndAlso picker.GetSelectedUrl() <> "" Then
+            If _codeViewActive Then
+                RichTextBox1.SelectedText = picker.GetSelectedUrl()
+            Else
+                InsertAtCursor(picker.GetSelectedUrl(), ed_InsertType.ed_InsertReplaceSelection)
+            End If
+            IsDirty = True
+        End If
+        picker.Dispose()
+    End Sub
+
+    Public Event CommandsToolbarButtonClicked As CommandsToolbarButtonClickedEventHandler
+
+    Private Sub OnToolbarItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
+        RaiseEvent CommandsToolbarButtonClicked(Me, New CommandsToolbarButtonClickedEventArgs(e.ClickedItem))
+    End Sub
+
+    ''' <summary>
+    ''' In code view, Cut and Copy follow the source selection.
+    ''' </summary>
+    Private Sub OnCodeViewSelectionChanged(sender As Object, e As EventArgs) Handles RichTextBox1.SelectionChanged
+        tsbCopy.Enabled = RichTextBox1.SelectionLength > 0
+        tsbCut.Enabled = RichTextBox1.SelectionLength > 0 And Not RichTextBox1.Locked
+    End Sub
+
+    ''' <summary>
+    ''' A key that changed the source marks the document dirty; the host hears of every key, as in
+    ''' design view.
+    ''' </summary>
+    Private Sub OnCodeViewKeyUp(sender As Object, e As KeyEventArgs) Handles RichTextBox1.KeyUp
+        If RichTextBox1.Modified Then IsDirty = True
+        RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringResources.StringLookup.XjLScbqW3S(29550)))
     End Sub
 
 End Class

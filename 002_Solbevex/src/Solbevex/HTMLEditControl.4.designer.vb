@@ -168,7 +168,8 @@ Partial Public Class HTMLEditControl
     ''' <summary>
     ''' Removes the current element's tag and keeps its content in its place, as one undo step.
     ''' </summary>
-    Private Sub RemoveParentElement(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub RemoveParentElement(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteTagToolStripMenuItem.Click
+        If CheckLicense(sender) Then Exit Sub
         If _currentElement Is Nothing OrElse _currentElement.TagName.ToLower = "body" Then Exit Sub
         Try
             BeginUndoUnit()
@@ -201,6 +202,8 @@ Partial Public Class HTMLEditControl
         InitializeBrowser()
 
         _toolbarMenu = New HtmlEntityMap.HtmlEntityDecoder()
+        tsbOrderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.ListDropDown)
+        tsbUnorderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.BulletDropDown)
 
         Me.ResumeLayout(False)
     End Sub

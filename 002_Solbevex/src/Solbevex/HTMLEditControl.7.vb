@@ -66,6 +66,10 @@ Partial Public Class HTMLEditControl
                     HandleDeleteKey()
                     kevent.returnValue = False
                     bMyProcess = False
+                ElseIf kevent.keyCode = Keys.Back Then
+                    HandleBackspace()
+                    kevent.returnValue = False
+                    bMyProcess = False
                 ElseIf kevent.keyCode = Keys.Tab Then
                     ' Inside a table, Tab moves between cells and Shift+Tab moves back. Elsewhere
                     ' it indents or outdents. The default is cancelled either way so the browser's

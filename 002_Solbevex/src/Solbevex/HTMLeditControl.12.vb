@@ -374,7 +374,7 @@ Namespace Solbevex
 
         End Sub
 
-        Private Sub OnInsertTable(ByVal sender As System.Object, ByVal e As GridSelection.CellSelectedEventArgs)
+        Private Sub OnInsertTable(ByVal sender As System.Object, ByVal e As GridSelection.CellSelectedEventArgs) Handles TableOptionsToolStripMenuItem.ColorChosen
 
             If Not CheckLicense(sender) Then
 
