@@ -40,7 +40,7 @@ Class MarkupRichTextBox
                         Me.SelectionStart = idx
                         While idx > 0
                             Dim c1 As String = Me.Text.Substring(idx, 1)
-                            If c1 = "<" Then
+                            If c1 = ">" Then
                                 idx += 1
                                 Exit While
                             End If
@@ -56,7 +56,7 @@ Class MarkupRichTextBox
                         Dim idx As Int32 = Me.SelectionStart
                         While idx > 0
                             Dim c1 As String = Me.Text.Substring(idx, 1)
-                            If c1 = ">" Then
+                            If c1 = "<" Then
                                 idx += 1
                                 Exit While
                             End If

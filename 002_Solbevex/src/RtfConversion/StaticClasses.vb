@@ -73,7 +73,7 @@ Namespace RtfConversion
                     ' ReadTag leaves position on the closing ">", and the increment at the end of
                     ' the loop steps past it.
                     ReadTag(html, position, tag, tagName, isOpening)
-                    If InStr(1, "/Table/Tr/Tbody/Ul/Ol", tagName, CompareMethod.Text) > 0 Then
+                    If InStr(1, "<Table><Tr><Tbody><Ul><Ol>", tagName, CompareMethod.Text) > 0 Then
                         ' The opening tag is written at the outer level and its content starts one
                         ' level deeper. A closing tag lowers the level first, so it lines up with
                         ' its opener.
@@ -88,7 +88,7 @@ Namespace RtfConversion
                             line = line + tag
                             FlushLine(builder, line, indentLevel)
                         End If
-                    ElseIf InStr(1, "TrLiTd", tagName, CompareMethod.Text) > 0 And isOpening Then
+                    ElseIf InStr(1, "<Tr><Li><Td>", tagName, CompareMethod.Text) > 0 And isOpening Then
                         FlushLine(builder, line, indentLevel)
                         line = line + tag
                     Else
@@ -129,11 +129,11 @@ Namespace RtfConversion
                 Dim content As String = line.Replace(indentChar, Nothing)
                 If Not content = "" AndAlso Len(content) > 0 Then
                     If separate Then
-                        builder.Append("" + line)
+                        builder.Append(vbCrLf + line)
                     Else
                         builder.Append(line)
                     End If
-                    If Not Right(line, 2) = "" Then builder.Append("")
+                    If Not Right(line, 2) = vbCrLf Then builder.Append(vbCrLf)
                 End If
                 line = New String(indentChar, level)
             End If
@@ -153,9 +153,9 @@ Namespace RtfConversion
 
             On Error Resume Next
 
-            If Mid(html, position, 4) = "" Then
+            If Mid(html, position, 4) = "<!--" Then
 
-                tagName = ""
+                tagName = "<!--"
                 tag = tagName
                 position = position + 3
                 isOpening = True
@@ -173,7 +173,7 @@ Namespace RtfConversion
                     tagName = tag
                 End If
 
-                If Left(tagName, 1) = "" Then
+                If Left(tagName, 1) = "/" Then
                     tagName = Right(tagName, Len(tagName) - 1)
                     isOpening = False
                 Else
