@@ -226,6 +226,15 @@ Namespace ColorPalette
                     Me.AddWebColors(32)
                 Case PaletteKind.WebColors16
                     Me.AddWebColors(16)
+                Case PaletteKind.GrayScale
+                    ' Sixteen grays from black to white.
+                    For level As Integer = 0 To 255 Step 17
+                        Me._colors.Add(Color.FromArgb(level, level, level))
+                    Next
+                Case PaletteKind.Foreground
+                    ' The text and highlight colours: the web colours at step 64, which the
+                    ' drop-down scrolls within its visible rows.
+                    Me.AddWebColors(64)
             End Select
         End Sub
 
@@ -357,7 +366,6 @@ Namespace ColorPalette
                     Using sb As SolidBrush = New SolidBrush(Me._colors(i))
                         e.Graphics.FillRectangle(sb, r)
                     End Using
-                    Console.WriteLine(Me._colors(i).Name & "C: " & r.X.ToString & "C: " & r.Y.ToString)
                     ' The selected cell gets a red outline with a white one just inside it.
                     If i = Me._selectedIndex Then
                         e.Graphics.DrawRectangle(Pens.Red, r)
@@ -366,8 +374,6 @@ Namespace ColorPalette
                     Else
                         e.Graphics.DrawRectangle(Pens.Gray, r)
                     End If
-                Else
-                    Console.WriteLine(Me._colors(i).Name & ": False")
                 End If
             Next
             MyBase.OnPaint(e)
@@ -459,7 +465,7 @@ Namespace ColorPalette
                 Dim w As Integer = Me.CellWidth + Me.CellSpacing
                 Dim y As Integer = p.Y - Me.CellSpacing
                 Dim h As Integer = Me.CellHeight + Me.CellSpacing
-                If (x >= 0 AndAlso x \ w < Me.CellWidth) AndAlso (y >= 0 AndAlso y \ h < Me._rowCount) Then
+                If (x >= 0 AndAlso x \ w < Me.Columns) AndAlso (y >= 0 AndAlso y \ h < Me._rowCount) Then
                     x \= w
                     If x < Me.Columns Then
                         Dim index As Integer = (y \ h * Me.Columns) + x

@@ -73,8 +73,8 @@ Class PaletteDropDownButton
         AddHandler _palette.ValueChanged, AddressOf Palette_ValueChanged
     End Sub
     Private Sub Palette_CellSelected(ByVal sender As Object, ByVal e As GridSelection.CellSelectedEventArgs)
-        _selectedRow = e.Column
-        _selectedColumn = e.Row
+        _selectedRow = e.Row
+        _selectedColumn = e.Column
         _dropDown.Close(ToolStripDropDownCloseReason.ItemClicked)
         RaiseEvent ColorChosen(Me, e)
     End Sub

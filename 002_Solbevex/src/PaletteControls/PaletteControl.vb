@@ -123,7 +123,7 @@ Friend Class PaletteControl
             For CRow = 0 To CInt(Me.Height / (mItemHeight + mItemSpacing))
                 GetCellBounds(CCol, CRow, r)
 
-                If e.ClipRectangle.IntersectsWith(r) And Not e.ClipRectangle.IntersectsWith(New Rectangle(mLabel.Location, mLabel.Size)) Then
+                If e.ClipRectangle.IntersectsWith(r) And Not r.IntersectsWith(New Rectangle(mLabel.Location, mLabel.Size)) Then
                     ' DrawRectangle outlines one pixel wider and taller than the rectangle, so
                     ' shrink it to keep the outline inside the cell.
                     r.Width = r.Width - 1
@@ -133,8 +133,8 @@ Friend Class PaletteControl
                         ' Columns run outer and rows inner, so the last red cell, the one nearest
                         ' the pointer, is what stays recorded. A click reports whatever the last
                         ' paint recorded.
-                        mSR = CCol + 1
-                        mSC = CRow + 1
+                        mSR = CRow + 1
+                        mSC = CCol + 1
                         mLabel.Text = "Cell Reference: " + mSR.ToString() + " x " + mSC.ToString()
 
                     Else

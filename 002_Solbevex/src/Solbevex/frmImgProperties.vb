@@ -19,10 +19,10 @@ Friend Class frmImgProperties
         'Add any initialization after the InitializeComponent() call
 
         If LanguageFile <> "" Then
-            Dim localize As New localize
+            Dim localize As New ToolbarConfig.MenuConfigLoader
             ' Errors from localize are re-raised as this form's own ConfigurationError.
-            AddHandler localize.ConfigurationError, Sub(errSource As String, errDesc As String) RaiseEvent ConfigurationError(errSource, errDesc)
-            localize.ApplyLanguage(LanguageFile, Me)
+            AddHandler localize.ErrorOccurred, Sub(errSource As String, errDesc As String) RaiseEvent ConfigurationError(errSource, errDesc)
+            localize.ApplyConfigToForm(LanguageFile, Me)
             localize = Nothing
         End If
 

@@ -17,10 +17,10 @@ Friend Class frmTableProperties
         ' Add any initialization after the InitializeComponent() call.
 
         If LanguageFile <> "" Then
-            Dim loc As New Solbevex.localize()
+            Dim loc As New ToolbarConfig.MenuConfigLoader()
             ' Passes localisation errors on through this dialog's own ConfigurationError event.
-            AddHandler loc.ConfigurationError, Sub(errSource As String, errDesc As String) RaiseEvent ConfigurationError(errSource, errDesc)
-            loc.ApplyLanguage(LanguageFile, Me)
+            AddHandler loc.ErrorOccurred, Sub(errSource As String, errDesc As String) RaiseEvent ConfigurationError(errSource, errDesc)
+            loc.ApplyConfigToForm(LanguageFile, Me)
             loc = Nothing
         End If
 

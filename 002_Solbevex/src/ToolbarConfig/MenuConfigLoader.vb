@@ -61,7 +61,7 @@ Namespace ToolbarConfig
 
                 For Each XmlMainNode In XmlLanguageChildNodes
                     ' A FORM without a name attribute throws here and stops the whole pass.
-                    If XmlMainNode.Attributes.Item("name").Value = pForm.Name Then
+                    If XmlMainNode.Attributes.GetNamedItem("name").Value = pForm.Name Then
 
                         'Assign the values with each control caption.
                         For Each XmlChildNode In XmlMainNode.ChildNodes
@@ -69,8 +69,8 @@ Namespace ToolbarConfig
                             ' attributes. A comment node or a missing attribute throws, which ends
                             ' the pass with earlier captions already applied. Only Text is set
                             ' here; tooltips are not read.
-                            ControlName = XmlChildNode.Attributes.Item("name").Value
-                            ControlText = XmlChildNode.Attributes.Item("caption").Value
+                            ControlName = XmlChildNode.Attributes.GetNamedItem("name").Value
+                            ControlText = XmlChildNode.Attributes.GetNamedItem("caption").Value
 
                             'Recurse in children of children
                             SetPropertiesOnChildControl(pForm, ControlName, ControlText, ControlTooltip)
@@ -126,31 +126,31 @@ Namespace ToolbarConfig
                 For Each XmlMainNode In XmlLanguageChildNodes
                     ' The FORM name is matched without regard to case. Every matching FORM is
                     ' applied in file order, so later entries overwrite earlier ones.
-                    If XmlMainNode.Attributes.Item("name").Value.ToLower = "htmleditcontrol" Then
+                    If XmlMainNode.Attributes.GetNamedItem("name").Value.ToLower = "htmleditcontrol" Then
 
                         'Assign the values with each control caption.
                         For Each XmlChildNode In XmlMainNode.ChildNodes
-                            ControlName = XmlChildNode.Attributes.Item("name").Value
-                            ControlText = XmlChildNode.Attributes.Item("caption").Value
+                            ControlName = XmlChildNode.Attributes.GetNamedItem("name").Value
+                            ControlText = XmlChildNode.Attributes.GetNamedItem("caption").Value
                             ' Editor entries also need a tooltip attribute, which form and menu
                             ' entries do not.
-                            ControlTooltip = XmlChildNode.Attributes.Item("tooltip").Value
+                            ControlTooltip = XmlChildNode.Attributes.GetNamedItem("tooltip").Value
 
                             'Recurse in children of children
-                            If Not ControlName.StartsWith("t") Then
-                                ' Names that do not start with a lowercase "t" are looked up among
+                            If Not ControlName.StartsWith("tsbShow") Then
+                                ' Names other than the tsbShow… view markers are looked up among
                                 ' ToolStrip1's items.
                                 SetPropertiesOnChildControl(pControl.ToolStrip1, ControlName, ControlText, ControlTooltip)
                             Else
-                                ' Any "t" name other than tsbShowCode is taken as the design-view
-                                ' entry. Both pairs are only stored here, not shown.
+                                ' Any tsbShow… name other than tsbShowCode is taken as the
+                                ' design-view entry. Both pairs are only stored here, not shown.
                                 If ControlName = "tsbShowCode" Then
                                     'The show source code button is dynamic - put this into the class for reference
-                                    pControl.SavedStartMarker = XmlChildNode.Attributes.Item("tooltip").Value
-                                    pControl.StartMarker = XmlChildNode.Attributes.Item("caption").Value
+                                    pControl.SavedStartMarker = XmlChildNode.Attributes.GetNamedItem("tooltip").Value
+                                    pControl.StartMarker = XmlChildNode.Attributes.GetNamedItem("caption").Value
                                 Else
-                                    pControl.SavedEndMarker = XmlChildNode.Attributes.Item("tooltip").Value
-                                    pControl.ShowDesignText = XmlChildNode.Attributes.Item("caption").Value
+                                    pControl.SavedEndMarker = XmlChildNode.Attributes.GetNamedItem("tooltip").Value
+                                    pControl.ShowDesignText = XmlChildNode.Attributes.GetNamedItem("caption").Value
                                 End If
                             End If
                         Next XmlChildNode
@@ -217,12 +217,12 @@ Namespace ToolbarConfig
                 ControlTooltip = ""
 
                 For Each XmlMainNode In XmlLanguageChildNodes
-                    If XmlMainNode.Attributes.Item("name").Value.ToLower = "contextmenustrip" Then
+                    If XmlMainNode.Attributes.GetNamedItem("name").Value.ToLower = "contextmenustrip" Then
 
                         'Assign the values with each control caption.
                         For Each XmlChildNode In XmlMainNode.ChildNodes
-                            ControlName = XmlChildNode.Attributes.Item("name").Value
-                            ControlText = XmlChildNode.Attributes.Item("caption").Value
+                            ControlName = XmlChildNode.Attributes.GetNamedItem("name").Value
+                            ControlText = XmlChildNode.Attributes.GetNamedItem("caption").Value
 
                             'Recurse in children of children
                             SetPropertiesOnChildControl(pControl, ControlName, ControlText, ControlTooltip)
