@@ -126,11 +126,11 @@ Partial Public Class HTMLEditControl
             With Dlg
                 .CheckFileExists = True
                 .AutoUpgradeEnabled = True
-                .DefaultExt = ".htm"
+                .DefaultExt = ".jpg"
                 .FileName = ""
                 .Multiselect = False
-                .Title = "Open File"
-                .Filter = "All|*.*"
+                .Title = Resources.InsertImageButtonText
+                .Filter = Resources.ImageFileFormats
                 ' The flag is True only while the modal dialog is shown.
                 _isDialogOpen = True
                 Dim Result As System.Windows.Forms.DialogResult = .ShowDialog(Me)
@@ -141,8 +141,12 @@ Partial Public Class HTMLEditControl
                     Return Nothing
                 End If
             End With
-            ' Raised only for files picked in the dialog, never for a passed-in ImageURL.
-            RaiseEvent BeforeInsertImage(Me, New BeforeInsertImageEventArgs(ImageURL))
+            ' Raised only for files picked in the dialog, never for a passed-in ImageURL. The host
+            ' may change the file or cancel the insert.
+            Dim before As New BeforeInsertImageEventArgs(ImageURL)
+            RaiseEvent BeforeInsertImage(Me, before)
+            If before.Cancel Then Return Nothing
+            ImageURL = before.ImageURL
             Try
                 ImageUri = New Uri(ImageURL)
             Catch ex As Exception

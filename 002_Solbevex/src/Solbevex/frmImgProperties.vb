@@ -89,6 +89,16 @@ Friend Class frmImgProperties
         End If
     End Sub
 
+    ''' <summary>
+    ''' The sizes shown on opening are the proportions that the size boxes keep; with either one
+    ''' unknown there are none to keep.
+    ''' </summary>
+    Private Sub frmImgProperties_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        txtHeight.Tag = Val(txtHeight.Text)
+        txtWidth.Tag = Val(txtWidth.Text)
+        chkConstrainProportions.Checked = txtHeight.Tag > 0 AndAlso txtWidth.Tag > 0
+    End Sub
+
     Private Sub txtWidth_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtWidth.Leave
         'Remove decimal places
         txtWidth.Text = Math.Round(Val(txtWidth.Text))

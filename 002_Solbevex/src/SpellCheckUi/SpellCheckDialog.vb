@@ -88,9 +88,9 @@ Partial Class SpellCheckDialog
 
     Private Sub lstSpellingSuggestions_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstSpellingSuggestions.SelectedIndexChanged
         If lstSpellingSuggestions.SelectedIndex <> -1 Then
-            ' The placeholder entry is not a real word, so selecting it moves the selection back
-            ' to the first item.
-            If lstSpellingSuggestions.Items(lstSpellingSuggestions.SelectedIndex).ToString().StartsWith("PLACEHOLDER_NO_SUGGESTIONS") Then
+            ' The caller's placeholder entries ("<No Suggestions>", "<<More>>") are not words, so
+            ' selecting one moves the selection back to the first item.
+            If lstSpellingSuggestions.Items(lstSpellingSuggestions.SelectedIndex).ToString().StartsWith("<") Then
                 Try
                     lstSpellingSuggestions.SelectedIndex = 0
                 Catch ex As Exception

@@ -53,7 +53,10 @@ Namespace Viewer
                 ' ends the loop and the rows built so far are kept.
                 For Each ENoun In My.Resources.HTMLEntities.Split(vbCrLf)
                     Dim EN As String = ENoun.Split(",")(0).Replace(Chr(34), Nothing).Replace("'", Nothing)
-                    new_HTML = new_HTML + ("<tr><td width=30> " + EN + " </td><td>" + ENoun.Split(",")(2) + "</td><td>" + EN) + "</td></tr>"
+                    ' Each cell carries the entity's markup, which a click picks; "&amp;name;" reads
+                    ' back as "&name;".
+                    Dim Alt As String = " alt='&amp;" + ENoun.Split(",")(1) + ";'"
+                    new_HTML = new_HTML + ("<tr><td width=30" + Alt + "> " + EN + " </td><td" + Alt + ">" + ENoun.Split(",")(2) + "</td><td" + Alt + ">" + EN) + "</td></tr>"
                 Next
             Catch
             End Try
@@ -74,7 +77,7 @@ Namespace Viewer
         Private Sub iHTML_Click(sender As Object, e As HtmlElementEventArgs) Handles iHTML.Click
             Try
                 ' Any failure leaves the previous selection and the OK state unchanged.
-                selectedValue = Chr(34) + WebBrowser21.Document.GetElementFromPoint(e.ClientMousePosition).GetAttribute("alt")
+                selectedValue = WebBrowser21.Document.GetElementFromPoint(e.ClientMousePosition).GetAttribute("alt")
                 Label1.Text = WebBrowser21.Document.GetElementFromPoint(e.ClientMousePosition).InnerHtml
                 Label2.Text = Chr(34) + selectedValue
                 cmdOK.Enabled = True
