@@ -122,7 +122,7 @@ Partial Public Class HTMLEditControl
 
                 If SelectW Is Nothing Then Exit Sub
 
-                If SelectW.TagName.ToLower = "input" Then
+                If SelectW.TagName.ToLower = "img" Then
                     If EditImage(SelectW) Then
                         IsDirty = True
                     End If
@@ -294,12 +294,12 @@ Partial Public Class HTMLEditControl
         value = GetSelectionElementKind()
         Status.FormatBlockType = value
 
-        ' Like "Heading #" matches "Heading " plus one digit, e.g. "Heading 3". An empty kind is
-        ' shown as "Normal".
-        If value Like "Heading #" Then
-            FormatSelectionCombo.SelectedItem = value
+        ' A heading kind such as "Element: H3" shows as the box's "<H3>". An empty kind is shown as
+        ' a paragraph.
+        If value Like "Element: H#" Then
+            FormatSelectionCombo.SelectedItem = "<" & value.Substring(9) & ">"
         ElseIf value = "" Or value = "Normal" Then
-            FormatSelectionCombo.SelectedItem = "Normal"
+            FormatSelectionCombo.SelectedItem = "<P>"
         Else
             FormatSelectionCombo.SelectedItem = value
         End If

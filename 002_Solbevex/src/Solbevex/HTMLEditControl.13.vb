@@ -180,7 +180,7 @@ Partial Public Class HTMLEditControl
 
     Private Sub HandleComboPaint(ByVal sender As Object, _
         ByVal e As PaintEventArgs) Handles FormatSelectionCombo.Paint
-        e.Graphics.DrawString(Resources.Format, FormatSelectionCombo.Font, Brushes.LightGray, e.ClipRectangle.Left, e.ClipRectangle.Top)
+        If FormatSelectionCombo.Text = "" Then e.Graphics.DrawString(Resources.Format, FormatSelectionCombo.Font, Brushes.LightGray, e.ClipRectangle.Left, e.ClipRectangle.Top)
     End Sub
 
     <SecurityCritical(), SecurityPermission(SecurityAction.LinkDemand, Flags:=SecurityPermissionFlag.UnmanagedCode)> _
@@ -195,8 +195,8 @@ Partial Public Class HTMLEditControl
             ' moved.
             Dim q As mshtml.IHTMLTxtRange = r.duplicate()
             q.moveToElementText(parent)
-            If q.compareEndPoints("", r) = 0 Then
-                If CallByName(q, "", CallType.Get) = CallByName(r, "", CallType.Get) Then
+            If q.compareEndPoints("EndToEnd", r) = 0 Then
+                If CallByName(q, "text", CallType.Get) = CallByName(r, "text", CallType.Get) Then
                     Return True
                 End If
                 Return False
@@ -238,21 +238,21 @@ Partial Public Class HTMLEditControl
 
         ' The resource strings are Like patterns, so *, ?, # and [ in them act as wildcards.
         If FormatSelectionCombo.SelectedItem Like Resources.BlockQuoteFormatted Then
-            If CallByName(_browser.Document.DomDocument.selection, "", CallType.Get) = "Text" Then
+            If CallByName(_browser.Document.DomDocument.selection, "type", CallType.Get) = "Text" Then
                 If IsCaretAtEdge() Then
-                    _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), Len(FormatSelectionCombo.SelectedItem)) & ">")
+                    _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), 2, Len(FormatSelectionCombo.SelectedItem) - 2) & ">")
                 Else
                     TextRange = CType(_browser.Document.DomDocument.selection.createRange(), mshtml.IHTMLTxtRange)
                     parentElement = TextRange.parentElement()
-                    If CallByName(CallByName(parentElement, "", CallType.Get), "", CallType.Get) > 0 Then
-                        _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), Len(FormatSelectionCombo.SelectedItem)) & ">")
+                    If CallByName(CallByName(parentElement, "children", CallType.Get), "length", CallType.Get) > 0 Then
+                        _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), 2, Len(FormatSelectionCombo.SelectedItem) - 2) & ">")
                     Else
                         ' Wrapping in one undo unit lets creating the element and moving the
                         ' content into it be undone as a single step.
                         BeginUndoUnit()
                         cur_contant = _browser.Document.DomDocument.selection.createRange().htmlText
 
-                        newElement = Me._browser.Document.CreateElement("<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), Len(FormatSelectionCombo.SelectedItem)))
+                        newElement = Me._browser.Document.CreateElement(Mid(CType(FormatSelectionCombo.SelectedItem, String), 2, Len(FormatSelectionCombo.SelectedItem) - 2))
                         InsertMarkupElement(newElement, CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), TextRange)
                         newElement.InnerHtml = cur_contant
                         EndUndoUnit()
@@ -267,7 +267,7 @@ Partial Public Class HTMLEditControl
                     End If
                 End If
             Else
-                _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), Len(FormatSelectionCombo.SelectedItem)) & ">")
+                _browser.Document.ExecCommand("FormatBlock", False, "<" & Mid(CType(FormatSelectionCombo.SelectedItem, String), 2, Len(FormatSelectionCombo.SelectedItem) - 2) & ">")
             End If
         ElseIf FormatSelectionCombo.SelectedItem Like Resources.NormalFormatted Or FormatSelectionCombo.SelectedItem Like "" Then
             ' An empty entry falls back to a plain paragraph.

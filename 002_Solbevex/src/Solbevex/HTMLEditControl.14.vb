@@ -66,9 +66,9 @@ Partial Public Class HTMLEditControl
     Private Sub OnForeColorChanged(sender As Object, e As ColorEventArgs) Handles tsbForeColor.ColorPicked
         If CheckLicense(sender) Then Exit Sub
 
-        ' The palette's hex value is applied as a CSS property on the selection. The control is
+        ' The palette's hex value is applied with the engine's colour command. The control is
         ' marked dirty even if the selection was empty.
-        setPropertyOnSelection("color", e._hexColor)
+        setPropertyOnSelection("ForeColor", e._hexColor)
         RefreshCurrentElement()
         Me.IsDirty = True
     End Sub
@@ -76,7 +76,7 @@ Partial Public Class HTMLEditControl
     Private Sub OnBackColorChanged(sender As Object, e As ColorEventArgs) Handles tsbBackColor.ColorPicked
         If CheckLicense(sender) Then Exit Sub
 
-        setPropertyOnSelection("background-color", e._hexColor)
+        setPropertyOnSelection("BackColor", e._hexColor)
         RefreshCurrentElement()
         Me.IsDirty = True
     End Sub

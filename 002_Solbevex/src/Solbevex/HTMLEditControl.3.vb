@@ -27,9 +27,8 @@ Partial Public Class HTMLEditControl
             Try
                 objNewElement = _browser.Document.CreateElement("DIV")
                 ' The DIV only parses the markup; its InnerHtml is what gets pasted. The markers
-                ' and every non-breaking space are stripped first, including any inside the given
-                ' HTML.
-                objNewElement.InnerHtml = HTMLText.Replace("#RT_", Nothing).Replace("#END", Nothing).Replace("&nbsp;", Nothing)
+                ' are stripped first.
+                objNewElement.InnerHtml = HTMLText.Replace("#RT_", Nothing).Replace("#END", Nothing)
                 iHTMLDoc = CType(_browser.Document.DomDocument, IHTMLDocument2)
             Catch
                 ' Each release has its own Try, so one failure cannot skip the rest.

@@ -293,7 +293,7 @@ Partial Public Class HTMLEditControl
 	End Sub
 
 	Private Sub ListStyle_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tsbOrderedList.DropDownItemClicked
-		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("ListParagraph")
+		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("OL")
 		Dim o As mshtml.IHTMLTxtRange
         Try
             If TargetStyleSheet Is Nothing Then
@@ -302,23 +302,12 @@ Partial Public Class HTMLEditControl
 
                 o = Me._browser.Document.DomDocument.selection.createRange
                 Me._currentElement = CreateHtmlElement(o.parentElement(), Me._browser)
-                TargetStyleSheet = FindLinkAncestor("ListParagraph")
+                TargetStyleSheet = FindLinkAncestor("OL")
             End If
             BeginUndoUnit()
-            Select Case e.ClickedItem.ToolTipText
-                Case "Return to Normal"
-                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "normal")
-                Case "Bold"
-                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "bolder")
-                Case "Medium"
-                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "medium")
-                Case "Semi Bold"
-                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "600")
-                Case "Extra Bold"
-                    TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "800")
-                Case Else
-                    TargetStyleSheet.Style = RemoveSelector(TargetStyleSheet.Style, "font-weight")
-            End Select
+            ' The drop-down's icons in their order (ListStyleDropDown).
+            Dim styles() As String = {"lower-alpha", "lower-roman", "lower-greek", "upper-alpha", "upper-roman", "decimal"}
+            TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
             EndUndoUnit()
         Catch
         End Try
@@ -333,24 +322,18 @@ Partial Public Class HTMLEditControl
 	End Sub
 
 	Private Sub BulletStyle_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tsbUnorderedList.DropDownItemClicked
-		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("BulletParagraph")
+		Dim TargetStyleSheet As HtmlElement = FindLinkAncestor("UL")
 		Dim o As mshtml.IHTMLTxtRange
         Try
             If TargetStyleSheet Is Nothing Then
                 Me.unnumbered_list()
 				o = Me._browser.Document.DomDocument.selection.createRange
 				Me._currentElement = CreateHtmlElement(o.parentElement(), Me._browser)
-				TargetStyleSheet = FindLinkAncestor("BulletParagraph")
+				TargetStyleSheet = FindLinkAncestor("UL")
 			End If
 			BeginUndoUnit()
-			Select Case e.ClickedItem.ToolTipText
-				Case "Return to Normal"
-					TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "normal")
-				Case "Bold"
-					TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "font-weight", "bolder")
-				Case Else
-					TargetStyleSheet.Style = RemoveSelector(TargetStyleSheet.Style, "font-weight")
-			End Select
+			Dim styles() As String = {"disc", "circle", "square"}
+			TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
 			EndUndoUnit()
 		Catch
 		End Try

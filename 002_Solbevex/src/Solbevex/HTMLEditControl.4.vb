@@ -170,19 +170,19 @@ Partial Public Class HTMLEditControl : Inherits UserControl
     End Function
 
     Private Function IsSpecialTag(tagName As String) As Boolean
-        ' Exact, case-sensitive match, so callers must pass lower-case names. A Nothing tagName
-        ' throws and yields False.
+        ' Matched without regard to case, as the engine reports tag names in upper case. A Nothing
+        ' tagName throws and yields False.
         Try
-            Return Array.Exists(New String() {"blockquote"}, Function(item) tagName.Equals(item))
+            Return Array.Exists(New String() {"blockquote"}, Function(item) tagName.Equals(item, StringComparison.OrdinalIgnoreCase))
         Catch
             Return False
         End Try
     End Function
 
     Private Function IsKnownTagName(tagName As String) As Boolean
-        ' Same rule: an exact, case-sensitive match on lower-case names, and False for Nothing.
+        ' Same rule: matched without regard to case, and False for Nothing.
         Try
-            Return Array.Exists(New String() {"a", "b", "big", "blockquote", "br", "center", "dir", "div", "em", "font", "h1", "h2", "h3", "h4", "h5", "h6", "hr", "i", "img", "li", "menu", "ol", "p", "pre", "s", "small", "span", "strike", "strong", "sub", "sup", "table", "td", "th", "tr", "u", "ul"}, Function(item) tagName.Equals(item))
+            Return Array.Exists(New String() {"a", "b", "big", "blockquote", "br", "center", "dir", "div", "em", "font", "h1", "h2", "h3", "h4", "h5", "h6", "hr", "i", "img", "li", "menu", "ol", "p", "pre", "s", "small", "span", "strike", "strong", "sub", "sup", "table", "td", "th", "tr", "u", "ul"}, Function(item) tagName.Equals(item, StringComparison.OrdinalIgnoreCase))
         Catch
             Return False
         End Try

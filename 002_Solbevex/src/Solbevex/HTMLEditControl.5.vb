@@ -28,7 +28,7 @@ Partial Public Class HTMLEditControl
             ' Every anchor with a name attribute adds an entry to the dialog's anchor list.
             For Each el As HtmlElement In _browser.Document.Body.GetElementsByTagName("a")
                 If el.GetAttribute("name") <> Nothing Then
-                    dlg.cboAnchorList.Items.Add(el.Id)
+                    dlg.cboAnchorList.Items.Add(el.GetAttribute("name"))
                 End If
             Next el
         Catch ex As Exception
@@ -111,20 +111,20 @@ Partial Public Class HTMLEditControl
                         ' Get set values
                         .cboTarget.SelectedItem = link.GetAttribute("target")
                         If url.Scheme = Uri.UriSchemeFile Then 'file://
-                            .cboProtocol.SelectedItem = url.Scheme & ":///"
-                            .TextBox1.Text = url.OriginalString.Replace(Uri.UriSchemeFile, Nothing)
+                            .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
+                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
                         ElseIf url.Scheme = Uri.UriSchemeFtp Then 'ftp://
-                            .cboProtocol.SelectedItem = url.Scheme & ":///"
-                            .TextBox1.Text = url.OriginalString.Replace(Uri.UriSchemeFtp, Nothing)
+                            .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
+                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
                         ElseIf url.Scheme = Uri.UriSchemeHttp Then 'http://
-                            .cboProtocol.SelectedItem = url.Scheme & ":///"
-                            .TextBox1.Text = url.OriginalString.Replace(Uri.UriSchemeHttp, Nothing)
+                            .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
+                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
                         ElseIf url.Scheme = Uri.UriSchemeHttps Then 'https://
-                            .cboProtocol.SelectedItem = url.Scheme & ":///"
-                            .TextBox1.Text = url.OriginalString.Replace(Uri.UriSchemeHttps, Nothing)
+                            .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
+                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
                         ElseIf url.Scheme = Uri.UriSchemeMailto Then 'mailto:
-                            .cboProtocol.SelectedItem = url.Scheme & ":///"
-                            .TextBox1.Text = url.OriginalString.Replace(Uri.UriSchemeMailto, Nothing)
+                            .cboProtocol.SelectedItem = url.Scheme & ":"
+                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
                         Else
                             ' For other schemes the "://" form is used, so on return the address
                             ' is built from protocol, base and text instead.
@@ -175,13 +175,13 @@ Setup:
 
                     Try
                         Try
-                            ' With a ":///" protocol the address is protocol plus text, and the
-                            ' relative checkbox is ignored.
-                            If dlg.cboProtocol.SelectedItem = Uri.UriSchemeFile & ":///" _
+                            ' With file or mailto the address is protocol plus text, and the relative
+                            ' checkbox is ignored, as the dialog composes it.
+                            If dlg.cboProtocol.SelectedItem = Uri.UriSchemeFile & Uri.SchemeDelimiter _
                                 Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeFtp & ":///" _
                                 Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeHttp & ":///" _
                                 Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeHttps & ":///" _
-                                Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeMailto & ":///" Then
+                                Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeMailto & ":" Then
                                 url = New Uri(dlg.cboProtocol.SelectedItem + dlg.TextBox1.Text)
                             ElseIf dlg.BaseURL <> "" And dlg.chkRelativeURL.Checked = True Then
                                 url = New Uri(dlg.cboProtocol.SelectedItem + dlg.BaseURL + dlg.TextBox1.Text)
@@ -261,11 +261,11 @@ Setup:
                     Dim newLink As HtmlElement
 
                     Try
-                        If dlg.cboProtocol.SelectedItem = Uri.UriSchemeFile & ":///" _
+                        If dlg.cboProtocol.SelectedItem = Uri.UriSchemeFile & Uri.SchemeDelimiter _
                             Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeFtp & ":///" _
                             Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeHttp & ":///" _
                             Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeHttps & ":///" _
-                            Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeMailto & ":///" Then
+                            Or dlg.cboProtocol.SelectedItem = Uri.UriSchemeMailto & ":" Then
                             url = New Uri(dlg.cboProtocol.SelectedItem + dlg.TextBox1.Text)
                         ElseIf dlg.BaseURL <> "" And dlg.chkRelativeURL.Checked = True Then
                             url = New Uri(dlg.cboProtocol.SelectedItem + dlg.BaseURL + dlg.TextBox1.Text)

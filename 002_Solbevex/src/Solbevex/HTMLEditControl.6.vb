@@ -352,8 +352,13 @@ Namespace Solbevex
                 _currentElement = _browser.Document.GetElementFromPoint(GetCaretPosition())
             End If
 
-            'Run base method
+            'Run base method, with the released key from the document's event
             Dim keys As EditorKeys
+            Dim kevent As Object = _browser.GetWindowEvent()
+            keys.Keycode = kevent.keyCode
+            keys.Shift = kevent.shiftKey
+            keys.Control = kevent.ctrlKey
+            keys.Alt = kevent.altKey
             Dim keyArgs As KeyEventArgs
             keyArgs = keys.GetKeyEventArgData()
             ' The base KeyUp runs before UserInteraction is raised.

@@ -183,24 +183,24 @@ Partial Public Class HTMLEditControl
         On Error Resume Next
         Dim cellIndex As Integer, rowIndex As Integer
         Dim myTable As HtmlElement = FindAncestorByTag("TABLE")
-        Dim myRow As HtmlElement = FindAncestorByTag("TBODY")
-        cellIndex = GetDimensionOfElement("TR", FindLinkAncestor("TR"))
+        Dim myRow As HtmlElement = FindAncestorByTag("TR")
+        cellIndex = FindLinkAncestor("TD").DomElement.cellIndex
         If bTrue = True Then
             If cellIndex = myRow.DomElement.cells.length - 1 Then
                 cellIndex = 0
-                rowIndex = myRow.DomElement.offsetParent + 1
+                rowIndex = myRow.DomElement.rowIndex + 1
             Else
-                rowIndex = myRow.DomElement.offsetParent
+                rowIndex = myRow.DomElement.rowIndex
                 cellIndex = cellIndex + 1
             End If
         ElseIf cellIndex = 0 Then
             cellIndex = myRow.DomElement.cells.length - 1
-            rowIndex = myRow.DomElement.offsetParent - 1
+            rowIndex = myRow.DomElement.rowIndex - 1
         Else
-            rowIndex = myRow.DomElement.offsetParent
+            rowIndex = myRow.DomElement.rowIndex
             cellIndex = cellIndex - 1
         End If
-        _currentElement = myTable.GetElementsByTagName("TBODY")(rowIndex).GetElementsByTagName("TR")(cellIndex)
+        _currentElement = myTable.GetElementsByTagName("TR")(rowIndex).GetElementsByTagName("TD")(cellIndex)
         MoveCursorToElement(_currentElement, HTMLEditControl.ELEM_ADJ.ELEM_ADJ_AfterBegin)
 
 

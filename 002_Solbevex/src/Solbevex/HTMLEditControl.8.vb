@@ -181,8 +181,9 @@ Partial Public Class HTMLEditControl
             objEvent.ReturnValue = False
         Else
             Try
+                ' A left click with a selection clears it, so the caret lands where the user clicked.
                 If _browser.Document.DomDocument.selection.type <> "None" AndAlso objEvent.Button = 1 Then
-                    _browser.Document.ExecCommand("inserthorizontalrule", False, "")
+                    _browser.Document.ExecCommand("Unselect", False, "")
                 End If
             Catch
             End Try
