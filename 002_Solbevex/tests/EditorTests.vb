@@ -1,5 +1,8 @@
 Imports Solbevex
 
+' Windows Forms under Mono runs one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The control as a host uses it: its code view and the events it raises to the host.
 Public Class EditorTests
 
@@ -17,16 +20,18 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub CodeViewActionsReachTheHostsHandlers()
+    Public Sub CodeViewActionsReachTheHostWhichMayCancelThem()
         Using editor As New HTMLEditControl()
             Dim interactions As New List(Of String)
-            Dim errors As New List(Of String)
             AddHandler editor.UserInteraction, Sub(s, e) interactions.Add(e.Description)
-            AddHandler editor.OperationError, Sub(s, e) errors.Add(e.ErrorSource)
+            AddHandler editor.CancellableUserInteraction, Sub(s, e) e.Cancel = True
+            editor.DocumentHTML = "<p>Hello</p>"
             editor.InCodeView = True
+            editor.RichTextBox1.SelectAll()
             editor.cut_document()
             Assert.Equal({"cut_document"}, interactions)
-            Assert.Equal({"cut_document"}, errors)
+            Assert.Contains("Hello", editor.DocumentHTML)
+            Assert.False(editor.IsDirty)
         End Using
     End Sub
 
@@ -44,6 +49,25 @@ Public Class EditorTests
             ' The strip's own notice of a click, which a mouse click raises.
             GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.ToolStrip1, {New ToolStripItemClickedEventArgs(editor.tsbPrint)})
             Assert.Equal({editor.tsbPrint}, clicked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CodeViewCutPasteAndUndoWorkOnTheSourceFromTheToolbar()
+        Using form As New Form(), editor As New HTMLEditControl()
+            form.Controls.Add(editor)
+            form.Show()
+            editor.DocumentHTML = "<p>Hello</p>"
+            editor.InCodeView = True
+            editor.IsDirty = False
+            editor.RichTextBox1.Select(editor.RichTextBox1.Text.IndexOf("Hello"), 5)
+            editor.tsbCut.PerformClick()
+            Assert.DoesNotContain("Hello", editor.DocumentHTML)
+            Assert.True(editor.IsDirty)
+            Assert.Equal("Hello", Clipboard.GetText())
+            editor.RichTextBox1.Select(0, 0)
+            editor.tsbPaste.PerformClick()
+            Assert.StartsWith("Hello<p>", editor.DocumentHTML)
         End Using
     End Sub
 

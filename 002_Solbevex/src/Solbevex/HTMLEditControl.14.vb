@@ -587,11 +587,9 @@ Partial Public Class HTMLEditControl
     End Sub
 
     ''' <summary>
-    ''' A key that changed the source marks the document dirty; the host hears of every key, as in
-    ''' design view.
+    ''' The host hears of every key released in code view, as in design view.
     ''' </summary>
     Private Sub OnCodeViewKeyUp(sender As Object, e As KeyEventArgs) Handles RichTextBox1.KeyUp
-        If RichTextBox1.Modified Then IsDirty = True
         RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringResources.StringLookup.XjLScbqW3S(29550)))
     End Sub
 

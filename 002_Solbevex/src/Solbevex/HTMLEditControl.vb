@@ -43,12 +43,11 @@ Namespace Solbevex
                         RefreshToolbarState()
                     End If
                 End If
+                RefreshCurrentElement()
             Else
                 RichTextBox1.Cut()
             End If
-            ' This runs in both views and whenever a selection existed, and the document is marked
-            ' dirty even if nothing was removed.
-            RefreshCurrentElement()
+            ' The document is marked dirty even if nothing was removed.
             IsDirty = True
             Return
 errorHandler:
@@ -283,6 +282,7 @@ errorHandler:
                 ' Code view accepts only the plain-text format, so formatting from the clipboard
                 ' is dropped.
                 RichTextBox1.Paste(DataFormats.GetFormat("Text"))
+                IsDirty = True
             End If
 
 Handler:
