@@ -426,22 +426,22 @@ Partial Public Class HTMLEditControl
 
     Private Sub OnInsertCellAfterClick(sender As Object, e As EventArgs) Handles InsertCellAfterToolStripMenuItem.Click
         Dim td As HtmlElement = FindLinkAncestor("td")
-        If Not td Is Nothing Then EditTable(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, _browser.Document.CreateElement("td")))
+        If Not td Is Nothing Then ApplyEdit(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, _browser.Document.CreateElement("td")))
     End Sub
 
     Private Sub OnInsertCellBeforeClick(sender As Object, e As EventArgs) Handles InsertCellBeforeToolStripMenuItem.Click
         Dim td As HtmlElement = FindLinkAncestor("td")
-        If Not td Is Nothing Then EditTable(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeBegin, _browser.Document.CreateElement("td")))
+        If Not td Is Nothing Then ApplyEdit(Sub() td.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeBegin, _browser.Document.CreateElement("td")))
     End Sub
 
     Private Sub OnDeleteCellClick(sender As Object, e As EventArgs) Handles DeleteCellToolStripMenuItem.Click
         Dim td As HtmlElement = FindLinkAncestor("td")
-        If Not td Is Nothing Then EditTable(Sub() td.Parent.DomElement.removeChild(td.DomElement))
+        If Not td Is Nothing Then ApplyEdit(Sub() td.Parent.DomElement.removeChild(td.DomElement))
     End Sub
 
     Private Sub OnDeleteRowClick(sender As Object, e As EventArgs) Handles DeleteRowToolStripMenuItem.Click
         Dim tr As HtmlElement = FindAncestorByTag("tr")
-        If Not tr Is Nothing Then EditTable(Sub() tr.Parent.DomElement.removeChild(tr.DomElement))
+        If Not tr Is Nothing Then ApplyEdit(Sub() tr.Parent.DomElement.removeChild(tr.DomElement))
     End Sub
 
     ''' <summary>
@@ -453,7 +453,7 @@ Partial Public Class HTMLEditControl
         Dim table As HtmlElement = FindAncestorByTag("table")
         If td Is Nothing OrElse table Is Nothing Then Exit Sub
         Dim index As Integer = td.DomElement.cellIndex + offset
-        EditTable(Sub()
+        ApplyEdit(Sub()
                       Dim rows As Object = table.DomElement.rows
                       For i As Integer = 0 To rows.length - 1
                           If delete AndAlso index < rows.item(i).cells.length Then
@@ -466,9 +466,9 @@ Partial Public Class HTMLEditControl
     End Sub
 
     ''' <summary>
-    ''' Runs one table change as one undo step; a failure reaches the host as OperationError.
+    ''' Runs one document change as one undo step; a failure reaches the host as OperationError.
     ''' </summary>
-    Private Sub EditTable(ByVal change As Action)
+    Private Sub ApplyEdit(ByVal change As Action)
         Try
             BeginUndoUnit()
             change()
@@ -476,7 +476,7 @@ Partial Public Class HTMLEditControl
             RefreshCurrentElement()
             IsDirty = True
         Catch ex As Exception
-            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(EditTable), ex.Message))
+            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(ApplyEdit), ex.Message))
         End Try
     End Sub
 

@@ -171,16 +171,10 @@ Partial Public Class HTMLEditControl
     Private Sub RemoveParentElement(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteTagToolStripMenuItem.Click
         If CheckLicense(sender) Then Exit Sub
         If _currentElement Is Nothing OrElse _currentElement.TagName.ToLower = "body" Then Exit Sub
-        Try
-            BeginUndoUnit()
-            _currentElement.OuterHtml = _currentElement.InnerHtml
-            EndUndoUnit()
-            _currentElement = _browser.Document.Body
-            RefreshCurrentElement()
-            IsDirty = True
-        Catch ex As Exception
-            RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(RemoveParentElement), ex.Message))
-        End Try
+        ApplyEdit(Sub()
+                      _currentElement.OuterHtml = _currentElement.InnerHtml
+                      _currentElement = _browser.Document.Body
+                  End Sub)
     End Sub
 
 #Region "Component Designer generated code"
