@@ -141,8 +141,4 @@ Public Class DialogTests
         End Using
     End Sub
 
-    Private Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
-        GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {args})
-    End Sub
-
 End Class

@@ -47,7 +47,7 @@ Public Class EditorTests
             editor.tsbElementProperties.PerformClick()
             Assert.True(editor.PropertyGrid1.Visible)
             ' The strip's own notice of a click, which a mouse click raises.
-            GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.ToolStrip1, {New ToolStripItemClickedEventArgs(editor.tsbPrint)})
+            Raise(editor.ToolStrip1, "OnItemClicked", New ToolStripItemClickedEventArgs(editor.tsbPrint))
             Assert.Equal({editor.tsbPrint}, clicked)
         End Using
     End Sub

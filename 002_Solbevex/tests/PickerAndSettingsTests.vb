@@ -4,10 +4,6 @@ Imports Solbevex
 ' The host's settings (language file, hidden buttons) and the colour and table pickers.
 Public Class PickerAndSettingsTests
 
-    Private Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {args})
-    End Sub
-
     <Fact>
     Public Sub ALanguageFileRenamesTheToolbarTheMenusTheShowCodeButtonAndTheDialogs()
         Dim path = IO.Path.GetTempFileName()
