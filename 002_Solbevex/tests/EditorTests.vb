@@ -71,4 +71,27 @@ Public Class EditorTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AfterTheControlsDialogsAreCancelledTheHostTakesInputAgain()
+        Using form As New Form(), editor As New HTMLEditControl(), timer As New Timer() With {.Interval = 50}
+            form.Controls.Add(editor)
+            form.Show()
+            Dim cancelled As New List(Of String)
+            ' A user's click on the open dialog's Cancel (the activation form's is Button1).
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList()
+                                           cancelled.Add(dialog.Name)
+                                           CType(dialog.Controls.Find("cmdCancel", True).Concat(dialog.Controls.Find("Button1", True)).First(), Button).PerformClick()
+                                       Next
+                                   End Sub
+            timer.Start()
+            ' The licence check shows the activation form on the sixth counted action.
+            For i = 1 To 6
+                editor.tsbInsertLink.PerformClick()
+                Assert.True(form.Enabled)
+            Next
+            Assert.Equal({"HyperlinkDialog", "HyperlinkDialog", "HyperlinkDialog", "HyperlinkDialog", "HyperlinkDialog", "ActivationForm"}, cancelled)
+        End Using
+    End Sub
+
 End Class

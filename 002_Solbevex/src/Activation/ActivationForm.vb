@@ -13,11 +13,11 @@ Friend Class ActivationForm
     Dim isInputValid As Boolean
 
     ''' <summary>
-    ''' This button has CausesValidation off, so it closes the form even while a field is failing
-    ''' validation.
+    ''' This button has CausesValidation off and ends the modal form with a dialog result, which
+    ''' validates nothing, so it closes the form even while a field is failing validation.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Me.Close()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim startInfo As New ProcessStartInfo() With {.FileName = "https://store.example/purchase/product", .UseShellExecute = True}

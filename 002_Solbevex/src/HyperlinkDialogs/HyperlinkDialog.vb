@@ -81,12 +81,14 @@ Friend Class HyperlinkDialog
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         m_Ok = True
-        Me.Hide()
+        ' A dialog result ends the modal dialog and keeps the form, so the caller can still read
+        ' OK and the fields.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         m_Ok = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
     Private Sub cboProtocol_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboProtocol.SelectedIndexChanged
         Try

@@ -54,14 +54,14 @@ Friend Class frmImgProperties
 #Region "Event Handlers"
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         m_Cancelled = True
-        ' Hide rather than Close keeps the form alive, so the caller can still read UserCancelled,
-        ' ResetImage and the fields.
-        Hide()
+        ' A dialog result rather than Close keeps the form alive, so the caller can still read
+        ' UserCancelled, ResetImage and the fields.
+        DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         m_Cancelled = False
-        Hide()
+        DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReset.Click
@@ -69,7 +69,7 @@ Friend Class frmImgProperties
         txtWidth.Text = ""
         ' Both size boxes are emptied before the caller sees ResetImage.
         m_ResetImage = True
-        Hide()
+        DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>

@@ -80,9 +80,9 @@ Friend Class frmTableProperties
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         m_Cancelled = True
-        ' Hide rather than Close, so the caller can still read UserCancelled and TableHTML
-        ' afterwards.
-        Me.Hide()
+        ' A dialog result rather than Close, so the caller can still read UserCancelled and
+        ' TableHTML afterwards.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
@@ -95,7 +95,7 @@ Friend Class frmTableProperties
             ' Create new table
             NewTable()
         End If
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub NewTable()

@@ -49,8 +49,8 @@ Partial Class SpellCheckDialog
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
         SetCancelled(True)
-        ' Hiding ends a modal ShowDialog and leaves the flags readable by the caller.
-        Me.Hide()
+        ' A dialog result ends a modal ShowDialog and leaves the flags readable by the caller.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub lstSpellingSuggestions_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles lstSpellingSuggestions.DoubleClick
@@ -63,27 +63,27 @@ Partial Class SpellCheckDialog
 
     Private Sub cmdChange_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdChange.Click
         Change = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdChangeAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdChangeAll.Click
         SetChangeAllRequested(True)
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdAddToDictionary_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAddToDictionary.Click
         AddToDictionary = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdIgnoreAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdIgnoreAll.Click
         SetIgnoreAllRequested(True)
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdIgnore_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdIgnore.Click
         SetIgnoreRequested(True)
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub lstSpellingSuggestions_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstSpellingSuggestions.SelectedIndexChanged
@@ -135,8 +135,9 @@ Partial Class SpellCheckDialog
     End Sub
 
     Private Sub SpellCheckDialog_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing the window with its close box counts as Cancel.
-        If e.CloseReason = CloseReason.UserClosing Then
+        ' Closing the window with its close box counts as Cancel. A button's OK is kept: Mono
+        ' gives every close, a dialog result's too, as the user's.
+        If e.CloseReason = CloseReason.UserClosing AndAlso DialogResult <> DialogResult.OK Then
             SetCancelled(True)
             Me.Hide()
         End If

@@ -2,8 +2,8 @@ Namespace Viewer
     Partial Friend Class EntityPickerForm
 
         ''' <summary>
-        ''' Only Cancel sets this, and both buttons hide the dialog rather than close it, so the
-        ''' caller can still read IsCancelled and GetSelectedUrl afterwards.
+        ''' Only Cancel sets this, and both buttons end the dialog with a dialog result rather than
+        ''' close it, so the caller can still read IsCancelled and GetSelectedUrl afterwards.
         ''' </summary>
         Private cancelled As Boolean
 
@@ -38,11 +38,11 @@ Namespace Viewer
 
         Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
             cancelled = True
-            Me.Hide()
+            Me.DialogResult = DialogResult.Cancel
         End Sub
 
         Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
         End Sub
 
         Private Sub EntityPickerForm_Load(sender As Object, e As EventArgs) Handles Me.Load
