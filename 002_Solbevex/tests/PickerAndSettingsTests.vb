@@ -57,14 +57,26 @@ Public Class PickerAndSettingsTests
             Application.DoEvents()
             Dim picked As New List(Of Color)
             AddHandler editor.tsbForeColor.DropDown.Closed, Sub(s, e) picked.Add(editor.tsbForeColor.SelectedColor)
-            ' The second cell of the first row.
-            Cursor.Position = grid.PointToScreen(New Point(grid.CellSpacing * 2 + grid.CellWidth + 3, grid.CellSpacing + 3))
+            ' The fifth cell of the third row: web colour 2 * 8 + 4.
+            Cursor.Position = grid.PointToScreen(New Point(grid.CellSpacing + 4 * (grid.CellWidth + grid.CellSpacing) + 3, grid.CellSpacing + 2 * (grid.CellHeight + grid.CellSpacing) + 3))
             ' The colour then goes to the engine, which Mono doesn't have.
             Dim engine = Assert.Throws(Of TargetInvocationException)(Sub() Raise(grid, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             Assert.Contains("OnForeColorChanged", engine.InnerException.StackTrace)
-            Assert.Equal({Color.FromArgb(0, 0, 64)}, picked)
-            Assert.Equal(Color.FromArgb(0, 0, 64), editor.tsbForeColor.SelectedColor)
+            Assert.Equal({Color.FromArgb(0, 255, 0)}, picked)
+            Assert.Equal(Color.FromArgb(0, 255, 0), editor.tsbForeColor.SelectedColor)
             Assert.False(editor.tsbForeColor.DropDown.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheFontBoxOffersTheInstalledFontsUntilTheHostSetsItsList()
+        Using editor As New HTMLEditControl()
+            Assert.Equal(FontFamily.Families.Select(Function(family) family.Name), editor.FontToolStripComboBox.Items.Cast(Of String)())
+            Assert.NotEmpty(editor.FontsList)
+            editor.FontsList = {"Arial", "Verdana"}
+            Assert.Equal({"Arial", "Verdana"}, editor.FontsList)
+            editor.FontsList = Nothing
+            Assert.Equal({"Arial", "Verdana"}, editor.FontsList)
         End Using
     End Sub
 

@@ -468,7 +468,7 @@ Namespace ColorPalette
                 If (x >= 0 AndAlso x \ w < Me.Columns) AndAlso (y >= 0 AndAlso y \ h < Me._rowCount) Then
                     x \= w
                     If x < Me.Columns Then
-                        Dim index As Integer = (y \ h * Me.Columns) + x
+                        Dim index As Integer = ((y \ h) * Me.Columns) + x
                         If index >= 0 AndAlso index < Me._colors.Count Then Return index
                     End If
                 End If

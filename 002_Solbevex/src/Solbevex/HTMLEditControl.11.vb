@@ -360,7 +360,8 @@ L4:
     End Property
 
     ''' <summary>
-    ''' The font names the font box offers; Nothing keeps the designer's list.
+    ''' The font names the font box offers; Nothing keeps its list, at first the installed font
+    ''' families.
     ''' </summary>
     Public Property FontsList() As String()
         Get

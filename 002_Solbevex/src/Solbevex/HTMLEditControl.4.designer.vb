@@ -198,6 +198,8 @@ Partial Public Class HTMLEditControl
         _toolbarMenu = New HtmlEntityMap.HtmlEntityDecoder()
         tsbOrderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.ListDropDown)
         tsbUnorderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.BulletDropDown)
+        ' The font box offers the installed font families until a host sets FontsList.
+        FontsList = FontFamily.Families.Select(Function(family) family.Name).ToArray()
 
         Me.ResumeLayout(False)
     End Sub

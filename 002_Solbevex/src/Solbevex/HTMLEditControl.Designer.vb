@@ -554,7 +554,7 @@ Partial Public Class HTMLEditControl
         Me.FontSizeComboBox.AutoSize = False
         Me.FontSizeComboBox.DropDownWidth = 160
         Me.FontSizeComboBox.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.FontSizeComboBox.Items.AddRange(New Object() {"8", "9", "10", "11", "12", "14", "16"})
+        Me.FontSizeComboBox.Items.AddRange(New Object() {"1", "2", "3", "4", "5", "6", "7"})
         Me.FontSizeComboBox.Margin = New System.Windows.Forms.Padding(0, 1, 0, 0)
         Me.FontSizeComboBox.Name = "FontSizeComboBox"
         Me.FontSizeComboBox.Padding = New System.Windows.Forms.Padding(3)
