@@ -2,7 +2,7 @@ Imports CookieStrings
 Imports HtmlClipboard
 Imports ProductKeyValidation
 
-' The rules that the licence, the style editing and the clipboard paste rest on.
+' The rules that the licence, the style editing, the clipboard paste and the property grid rest on.
 Public Class RulesTests
 
     <Theory>
@@ -48,6 +48,13 @@ Public Class RulesTests
     Public Sub ClipboardHtmlRejectsAHeaderWithoutOffsets()
         Assert.Throws(Of FormatException)(Function() New ClipboardHtml("Version:0.9" & vbCrLf & "<b>x</b>"))
         Assert.Throws(Of FormatException)(Function() New ClipboardHtml("Version:0.9" & vbCrLf & "EndHTML:00000010" & vbCrLf))
+    End Sub
+
+    <Fact>
+    Public Sub TheImagesAlignInThePropertyGridOffersTheAlignListOfTheOtherElements()
+        Dim alignValues = Function(element As Type) ComponentModel.TypeDescriptor.GetProperties(element)("Align").Converter.GetStandardValues().Cast(Of String)()
+        Assert.Equal(alignValues(GetType(Solbevex.HTML_P)), alignValues(GetType(Solbevex.HTML_Img)))
+        Assert.Contains("center", alignValues(GetType(Solbevex.HTML_Img)))
     End Sub
 
 End Class

@@ -80,7 +80,7 @@ Partial Public Class HTMLEditControl
         Else
             Try
                 Mousekeys.Keycode = 0
-                Mousekeys.Shift = objmouse.Shift
+                Mousekeys.Shift = objmouse.shiftKey
                 Mousekeys.Control = objmouse.ctrlKey
                 Mousekeys.Alt = objmouse.altKey
             Catch

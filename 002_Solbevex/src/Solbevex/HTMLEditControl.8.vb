@@ -90,13 +90,13 @@ Partial Public Class HTMLEditControl
 
     Private Sub UpdateCursorShape(ByVal e As Object, ByVal o As System.EventArgs)
         Try
-            ' The cursor changes only while Ctrl is held, and any failure falls back to the
-            ' default cursor.
+            ' The cursor changes only while Ctrl is held: a hand over a link. Any failure falls
+            ' back to the default cursor.
             If App.Settings.NativeMethods.IsControlKeyDown() Then
                 Dim elem As System.Windows.Forms.HtmlElement = _
                 _browser.Document.GetElementFromPoint( _
                 _browser.PointToClient(System.Windows.Forms.Cursor.Position))
-                If HasAncestorTag("cursor", elem) Then
+                If HasAncestorTag("a", elem) Then
                     Me.Cursor = Cursors.Hand
                 Else
                     Me.Cursor = Cursors.Default

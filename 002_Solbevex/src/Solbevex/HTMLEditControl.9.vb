@@ -227,9 +227,9 @@ HandleError:
             End Try
 
             Try
-                Dim loc As New Drawing.Point(CInt(o.screenleft), CInt(o.screentop))
+                Dim loc As New Drawing.Point(CInt(o.clientX), CInt(o.clientY))
                 SrcElement = _browser.Document.GetElementFromPoint(loc)
-                If o.screenleft > _browser.Document.Body.ScrollRectangle.Width Then
+                If o.clientX > _browser.Document.Body.ScrollRectangle.Width Then
                     ' clicked beside the body: drop the focused element
                     _currentElement = Nothing
                     HideCaret()

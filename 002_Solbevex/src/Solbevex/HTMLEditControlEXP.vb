@@ -81,9 +81,8 @@ Partial Public Class HTMLEditControl
 
     Private Sub ApplyMenuSetting(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
         If CheckLicense(sender) Then Exit Sub
-        setPropertyOnSelection("APPLY_ATTRIBUTES", CStr(e.ClickedItem.Tag))
-        RefreshCurrentElement()
-        IsDirty = True
+        ' The picked class rule's class goes on the current element.
+        ApplyEdit(Sub() _currentElement.DomElement.className = CStr(e.ClickedItem.Tag))
     End Sub
 
     Private Sub ApplyMenuStyle(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)

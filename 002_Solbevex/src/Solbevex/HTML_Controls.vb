@@ -48,7 +48,7 @@ Class HTML_Img
     End Property
 
     <Category("Layout")>
-    <TypeConverter(GetType(ElementConverters.ElementValuesConverter))>
+    <TypeConverter(GetType(AlignConverters.AlignValuesConverter))>
     Public Property Align As String
         Get
             Try
@@ -77,7 +77,7 @@ Class HTML_Img
     Public Property Alt As String
         Get
             Try
-                Return m_HTMLElement.GetAttribute("nameProp")
+                Return m_HTMLElement.GetAttribute("alt")
             Catch
                 Return Nothing
             End Try
@@ -86,9 +86,9 @@ Class HTML_Img
             m_HTMLElement.Document.ExecCommand("ms-beginUndoUnit", False, "Set Property")
 
             If value = "" Then
-                m_HTMLElement.DomElement.removeAttribute("nameProp", False)
+                m_HTMLElement.DomElement.removeAttribute("alt", False)
             Else
-                m_HTMLElement.SetAttribute("nameProp", value)
+                m_HTMLElement.SetAttribute("alt", value)
             End If
 
             m_HTMLElement.Document.ExecCommand("ms-endUndoUnit", False, "Set Property")
@@ -190,8 +190,7 @@ Class HTML_P
     End Sub
 
     ''' <summary>
-    ''' Align values are offered through AlignValuesConverter. The image Align uses
-    ''' ElementValuesConverter instead.
+    ''' Align values are offered through AlignValuesConverter, as for the image and the table.
     ''' </summary>
     <Category("Layout")>
     <Description("Specifies the alignment of the text within a paragraph")>

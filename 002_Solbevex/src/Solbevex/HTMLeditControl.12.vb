@@ -113,6 +113,11 @@ Namespace Solbevex
 
                     If objFrmImage.txtAltText.Text <> "" Then eNeu.SetAttribute(StringLookup.GetString(13446), objFrmImage.txtAltText.Text)
                     If objFrmImage.txtBorder.Text <> "" Then eNeu.SetAttribute(StringLookup.GetString(13548), objFrmImage.txtBorder.Text)
+                    ' Reset takes the stored sizes out of the style, so the image shows at its own size.
+                    If objFrmImage.ResetImage Then
+                        objStyle.RemoveKey(StringLookup.GetString(13532))
+                        objStyle.RemoveKey(StringLookup.GetString(13518))
+                    End If
                     If objFrmImage.txtHeight.Text <> "" Then
                         If objFrmImage.txtHeight.Text = StringLookup.GetString(8276) Then
                             objStyle.SetKey(StringLookup.GetString(13532), StringLookup.GetString(8276))
