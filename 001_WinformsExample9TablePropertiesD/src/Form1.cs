@@ -82,6 +82,9 @@ namespace Winforms_Example_9___Table_Properties_Dialog
                 else
                     O.SetAttribute("bgColor", null);
             }
+            // With no table under the cursor, the new table goes in at the cursor.
+            else if (O2.UserCancelled == false)
+                HtmlEditControl1.InsertAtCursor(O2.TableHTML, HTMLEditControl.ed_InsertType.ed_InsertReplaceSelection);
 
             O2.Close();
         }

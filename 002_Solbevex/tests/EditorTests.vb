@@ -94,4 +94,55 @@ Public Class EditorTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheBrowsersSiteHandsTheEngineASnapHandlerThatKeepsAnImagesProportions()
+        Using browser As New Browsing.ExtendedWebBrowser()
+            Dim site = CType(browser.GetType().GetMethod("CreateWebBrowserSiteBase", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(browser, Nothing), App.Settings.NativeMethods.IInterfaceResolver)
+            Dim editHost As Guid = GetType(Solbevex.mshtml.IHTMLEditHost).GUID
+            Dim handle As IntPtr
+            Assert.NotEqual(0, site.QueryInterfaceHandle(Guid.NewGuid(), editHost, handle))
+            Assert.Equal(0, site.QueryInterfaceHandle(editHost, editHost, handle))
+            Dim snap = CType(Runtime.InteropServices.Marshal.GetObjectForIUnknown(handle), Solbevex.mshtml.IHTMLEditHost)
+            Dim image As New FakeImage()
+            Dim element = CType(image.GetTransparentProxy(), Solbevex.mshtml.IHTMLElement)
+            ' 200 x 100, dragged to 150 wide: 75 high.
+            Dim rect As New Solbevex.mshtml.RECT With {.right = 150, .bottom = 10}
+            snap.SnapRect(element, rect, Solbevex.mshtml.SnapEdge.Right)
+            Assert.Equal({150, 75}, {rect.right, rect.bottom})
+            Assert.Equal({150, 75}, {image.Values("width"), image.Values("height")})
+            ' Dragged to 80 high: 160 wide; past its first size, it stays at that size.
+            rect = New Solbevex.mshtml.RECT With {.right = 10, .bottom = 80}
+            snap.SnapRect(element, rect, Solbevex.mshtml.SnapEdge.Bottom)
+            Assert.Equal({160, 80}, {rect.right, rect.bottom})
+            rect = New Solbevex.mshtml.RECT With {.right = 10, .bottom = 300}
+            snap.SnapRect(element, rect, Solbevex.mshtml.SnapEdge.BottomRight)
+            Assert.Equal({200, 100}, {rect.right, rect.bottom})
+        End Using
+    End Sub
+
+    ' An image element as the engine hands it over, whose members are read and written by name.
+    Public Class FakeImage
+        Inherits Runtime.Remoting.Proxies.RealProxy
+        Implements Runtime.Remoting.IRemotingTypeInfo
+
+        Public Values As New Dictionary(Of String, Object) From {{"id", "photo"}, {"src", "photo.png"}, {"width", 200}, {"height", 100}}
+
+        Public Sub New()
+            MyBase.New(GetType(Solbevex.mshtml.IHTMLElement))
+        End Sub
+
+        Public Overrides Function Invoke(ByVal message As Runtime.Remoting.Messaging.IMessage) As Runtime.Remoting.Messaging.IMessage
+            Dim methodCall = CType(message, Runtime.Remoting.Messaging.IMethodCallMessage)
+            Dim name = methodCall.MethodName.Substring(4)
+            If methodCall.MethodName.StartsWith("set_") Then Values(name) = methodCall.Args(0)
+            Return New Runtime.Remoting.Messaging.ReturnMessage(If(methodCall.MethodName.StartsWith("get_"), Values(name), Nothing), Nothing, 0, Nothing, methodCall)
+        End Function
+
+        Public Property TypeName As String Implements Runtime.Remoting.IRemotingTypeInfo.TypeName
+
+        Public Function CanCastTo(ByVal fromType As Type, ByVal o As Object) As Boolean Implements Runtime.Remoting.IRemotingTypeInfo.CanCastTo
+            Return True
+        End Function
+    End Class
+
 End Class

@@ -93,5 +93,38 @@ Namespace Browsing
 
             MyBase.WndProc(m)
         End Sub
+
+        Protected Overrides Function CreateWebBrowserSiteBase() As WebBrowserSiteBase
+            Return New EditHostSite(Me)
+        End Function
+
+        ''' <summary>
+        ''' The browser's site. When the engine asks it for its edit host, it hands over one image
+        ''' snap handler, so a resized image keeps its proportions.
+        ''' </summary>
+        Protected Class EditHostSite
+            Inherits WebBrowserSite
+            Implements App.Settings.NativeMethods.IInterfaceResolver
+
+            Private ReadOnly _snapHandler As New ImageSnapping.ImageSnapHandler()
+
+            Public Sub New(ByVal host As ExtendedWebBrowser)
+                MyBase.New(host)
+            End Sub
+
+            ''' <summary>
+            ''' The service and the interface asked for are both the edit host's; any other gives
+            ''' E_NOINTERFACE.
+            ''' </summary>
+            Private Function QueryService(ByRef service As Guid, ByRef riid As Guid, ByRef handle As IntPtr) As Integer Implements App.Settings.NativeMethods.IInterfaceResolver.QueryInterfaceHandle
+                Dim editHost As Guid = GetType(Solbevex.mshtml.IHTMLEditHost).GUID
+                If service = editHost AndAlso riid = editHost Then
+                    handle = Marshal.GetComInterfaceForObject(_snapHandler, GetType(Solbevex.mshtml.IHTMLEditHost))
+                    Return 0
+                End If
+                handle = IntPtr.Zero
+                Return &H80004002
+            End Function
+        End Class
     End Class
 End Namespace

@@ -245,10 +245,11 @@ End Namespace
 
 Namespace ComInterfaces
 ''' <summary>
-''' Identified by GUID only. The trailing comments give the COM type each .NET type stands for:
-''' variant as Object, long as Integer, BSTR as String.
+''' Declared IDispatch-only, so calls bind by DispId and member order does not matter. The
+''' trailing comments give the COM type each .NET type stands for: variant as Object, long as
+''' Integer, BSTR as String.
 ''' </summary>
-<System.Runtime.InteropServices.Guid("3050F240-98B5-11CF-BB82-00AA00BDCE0B")> _
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("3050F240-98B5-11CF-BB82-00AA00BDCE0B"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIDispatch)> _
 Friend Interface IHTMLImgElement
     <System.Runtime.InteropServices.DispId(2002)> Property IsMap() As Boolean 'Boolean
     <System.Runtime.InteropServices.DispId(2008)> Property UseMap() As String

@@ -221,6 +221,19 @@ Partial Public Class HTMLEditControl
         AddHandler addend.Click, AddressOf OnAddToDictionaryClick
     End Sub
 
+    ''' <summary>
+    ''' Keeps the suggestions for the word last checked, which the Suggestions menu lists.
+    ''' </summary>
+    Private Sub OnSpellCheckResult(ByVal UserInterfaceAction As HighlightContext.NotifyKind, ByVal WordToCheck As String,
+        ByVal SuggestedAction As HighlightContext.EditAction, ByVal SuggestedReplacementWords As String,
+        ByRef ActualAction As HighlightContext.EditAction, ByRef ActualWord As String)
+        _misspelledWord = SuggestedReplacementWords
+    End Sub
+
+    Private Sub OnSpellCheckError(ByVal Source As String, ByVal errorMessage As String)
+        RaiseEvent OperationError(Me, New OperationErrorEventArgs(Source, errorMessage))
+    End Sub
+
     Private Sub OnAddToDictionaryClick(sender As Object, e As EventArgs)
         Try
             _highlightState.AddToDictionary(CStr(_highlightState.GetCurrentWord().Text))

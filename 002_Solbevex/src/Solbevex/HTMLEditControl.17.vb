@@ -37,6 +37,22 @@ Partial Public Class HTMLEditControl
         Public Delegate Sub ErrorCallback(ByVal Source As String,
         ByVal errorMessage As String)
 
+        ''' <summary>
+        ''' Checks the spelling in the browser's document, whose markup, display and rendering
+        ''' services it uses; each result goes to spellCheck and each error to errors.
+        ''' </summary>
+        Friend Sub New(ByVal browser As Browsing.ExtendedWebBrowser, ByVal spellCheck As SpellCheckCallback,
+        ByVal errors As ErrorCallback)
+            Host = browser
+            _document = browser.Document
+            MarkupServices = CType(_document.DomDocument, IMarkupServices)
+            _displayServices = CType(_document.DomDocument, IDisplayServices)
+            _renderingServices = CType(_document.DomDocument, IHighlightRenderingServices)
+            _htmlDocument4 = CType(_document.DomDocument, IHTMLDocument4)
+            SpellCheckHandler = spellCheck
+            _errorHandler = errors
+        End Sub
+
 
         <System.Security.SecurityCritical()>
         <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.LinkDemand, Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)>

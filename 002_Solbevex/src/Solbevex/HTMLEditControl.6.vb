@@ -128,6 +128,13 @@ Namespace Solbevex
                     _browser.Document.RightToLeft = (MyBase.RightToLeft <> System.Windows.Forms.RightToLeft.No)
                 Catch ex As Exception
                 End Try
+                ' Spelling is checked as it is typed in the loaded document.
+                Try
+                    _highlightState = New HighlightContext(_browser, AddressOf OnSpellCheckResult, AddressOf OnSpellCheckError)
+                    _highlightEnabled = True
+                Catch ex As Exception
+                    RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(HighlightContext), ex.Message))
+                End Try
                 ' fire event to say document fully loaded
                 RaiseEvent DocumentLoadComplete(Me, Nothing)
 
