@@ -14,6 +14,8 @@ Public Class CodeViewTests
     Public Sub FormatterIndentsContainersAndLinesUpTheirClosingTags()
         Dim lines = Shown(RtfConversion.RtfWriter.ConvertHtmlToRtf("<table><tr><td>a</td></tr></table><ul><li>x</li></ul><!-- c -->"))
         Assert.Equal({"<table>", " <tr>", "  <td>a</td>", " </tr>", "</table>", "<ul>", " <li>x</li>", "</ul>", "<!-- c -->"}, lines.Where(Function(l) l <> ""))
+        ' A "<" with no ">" after it stays as it was typed.
+        Assert.Equal({"a < b"}, Shown(RtfConversion.RtfWriter.ConvertHtmlToRtf("a < b")).Where(Function(l) l <> ""))
     End Sub
 
     <Fact>

@@ -23,7 +23,6 @@ Class HtmlSpellChecker
         End If
 
         tBodyWords = e.DomDocument.Selection.createRange()
-        Call tBodyWords.attachEvent("onerrorupdate")
         Call tBodyWords.select()
 
         If tBodyWords IsNot Nothing Then
@@ -33,13 +32,13 @@ Class HtmlSpellChecker
 
                 Dim tstring As String = Nothing
                 Call tBodyWords.select()
-                If Not (tBodyWords.BurstsRange Is Nothing) Then
+                If Not (tBodyWords.text Is Nothing) Then
                     ' The handler sets NewWord to replace the word, or CancelFurtherSpelling to
                     ' stop the walk.
-                    Dim hj As New Solbevex.SpellCheckWordEventArgs(tBodyWords.BurstsRange, tstring, bCancelFurtherSpelling)
+                    Dim hj As New Solbevex.SpellCheckWordEventArgs(tBodyWords, tBodyWords.text, bCancelFurtherSpelling)
                     RaiseEvent WordFound(Me, hj)
                     If Not (hj.NewWord Is Nothing) Then
-                        tBodyWords.BurstsRange = hj.NewWord
+                        tBodyWords.text = hj.NewWord
                     End If
                     ' Exit Do still reaches the Completed event below.
                     If hj.CancelFurtherSpelling = True Then Exit Do
@@ -109,6 +108,7 @@ ErrorHandler:
         'Move to end of word
         If _offset + _length <= Len(e.Body.InnerText) - 1 Then
             For i = 0 To _length - 1
+                selEnd.MoveUnit(Solbevex.mshtml.TextUnits.MoveUnit.MOVEUNIT_NEXTWORDEND)
                 selEnd.CurrentScope(Scope)
                 ' Leaving through CleanUp here returns Nothing because the result was never
                 ' assigned.
@@ -129,6 +129,9 @@ ErrorHandler:
         selCaret.Show(True)
         selCaret.MoveMarkupPointerToCaret(selStart)
         markupServices.MoveRangeToPointers(selStart, selEnd, Selection)
+        ' Past the last word both pointers stand at the end and the range holds no text, which
+        ' ends the walk.
+        If CObj(Selection).text = "" Then GoTo CleanUp
 
         'Return the selected range of text
         GetWordAtOffset = Selection

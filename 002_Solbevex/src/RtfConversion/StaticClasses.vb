@@ -142,7 +142,8 @@ Namespace RtfConversion
 
         ''' <summary>
         ''' Sets tag to the whole text between "&lt;" and the next "&gt;", and tagName to the part
-        ''' before the first space, both wrapped in angle brackets. Position is left on the "&gt;".
+        ''' before the first space, both wrapped in angle brackets. Position is left on the "&gt;", or
+        ''' past the end of the text when no "&gt;" follows; such a tag keeps its text as it was.
         ''' For example, "&lt;td class=x&gt;" gives tagName "&lt;td&gt;".
         ''' </summary>
         Private Sub ReadTag(ByRef html As String,
@@ -163,6 +164,8 @@ Namespace RtfConversion
             Else
 
                 Dim found As Long = InStr(position, html, ">")
+                ' A "<" with no ">" after it takes the rest of the text as its tag.
+                If found = 0 Then found = Len(html) + 1
                 tag = Mid(html, position + 1, found - position - 1)
                 position = found
                 found = InStr(1, tag, " ")
@@ -181,7 +184,7 @@ Namespace RtfConversion
                 End If
 
                 tagName = "<" + tagName + ">"
-                tag = "<" + tag + ">"
+                tag = "<" + tag + Mid(html, position, 1)
             End If
 
         End Sub
@@ -205,10 +208,11 @@ Namespace SystemInfo
 
                 Case 6
 
-                    If osVersion.Version.Minor > 1 Then name = "Windows 7"
+                    If osVersion.Version.Minor = 1 Then name = "Windows 7"
+                    If osVersion.Version.Minor > 1 Then name = "Windows 8"
 
                 Case 10
-                    name = "Windows 8"
+                    name = "Windows 10"
 
                 Case Else
                     name = "Unknown"

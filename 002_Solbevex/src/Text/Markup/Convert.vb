@@ -85,7 +85,7 @@ Module MarkupText
                 Case "<"
                     ' get collaring tag
                     StartEndColor(txt, FoundBraces, StartTagHtml, LastColor, startFound)
-                    If InStr(1, "/em/font/strong/i/u/b/small/span", LastColor, vbTextCompare) > 0 Then
+                    If InStr(1, "<em><font><strong><i><u><b><small><span>", LastColor, vbTextCompare) > 0 Then
                         If startFound Then
                             ' print local text
                             PrintText(Colorized, StrRet, TabAdd)
@@ -195,6 +195,8 @@ Module MarkupText
         Else
             Dim j As Long
             j = InStr(i, RetTxt, ">")
+            ' A "<" with no ">" after it takes the rest of the text as its tag.
+            If j = 0 Then j = Len(RetTxt) + 1
             ' Tag text without its brackets. For example, "<b x>" at positions 5 to 9 gives j = 9
             ' and Mid(txt, 6, 3) = "b x".
             StartTagHtml = Mid(RetTxt, i + 1, j - i - 1)
@@ -213,9 +215,10 @@ Module MarkupText
             Else
                 startFound = True
             End If
-            ' Both values are returned wrapped in angle brackets again.
+            ' Both values are returned wrapped in angle brackets again; a tag with no ">" keeps
+            ' its text as it was.
             LastColor = "<" + LastColor + ">"
-            StartTagHtml = "<" + StartTagHtml + ">"
+            StartTagHtml = "<" + StartTagHtml + Mid(RetTxt, i, 1)
         End If
 
     End Sub
