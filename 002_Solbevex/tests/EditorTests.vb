@@ -9,9 +9,9 @@ Public Class EditorTests
     <Fact>
     Public Sub CodeViewShowsTheDocumentAndGivesItsEditsBack()
         Using editor As New HTMLEditControl()
-            editor.DocumentHTML = "<html><body><p>Hello <a href=""x.htm"">link</a></p></body></html>"
+            editor.DocumentHTML = "<html><body><p>Hello <a href=""x.htm"">link</a> Café C:\docs</p></body></html>"
             editor.InCodeView = True
-            Assert.Contains("<a href=""x.htm"">", editor.RichTextBox1.Text)
+            Assert.Contains("<a href=""x.htm"">link</a> Café C:\docs", editor.RichTextBox1.Text)
             Assert.Contains("Hello", editor.DocumentHTML)
             editor.RichTextBox1.Text = editor.RichTextBox1.Text.Replace("Hello", "Bye")
             editor.InCodeView = False

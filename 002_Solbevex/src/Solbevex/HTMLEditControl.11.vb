@@ -433,7 +433,9 @@ L4:
     End Property
 
     Private Sub ShowCodeView(ByVal html As String)
-        RichTextBox1.Rtf = RtfConversion.RtfWriter.ConvertHtmlToRtf(If(html, ""), decoder:=_toolbarMenu)
+        ' The highlighter escapes backslashes and other characters for RTF itself, so the text goes
+        ' to it as it is.
+        RichTextBox1.Rtf = RtfConversion.RtfWriter.ConvertHtmlToRtf(If(html, ""), decoder:=_toolbarMenu, encodeUnicode:=False)
     End Sub
 
     ''' <summary>
