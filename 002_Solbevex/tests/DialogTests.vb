@@ -23,17 +23,22 @@ Public Class DialogTests
         Dim table As New FakeTable()
         table.width = "80%"
         table.border = "1"
+        table.style.cssText = "color: red"
         Using dialog As New frmTableProperties("")
             dialog.TableObject = table
             dialog.Show()
             Assert.Equal("80%", dialog.txtTableWidth.Text)
+            Assert.Equal("color: red", dialog.txtTableCSSRules.Text)
             Assert.False(dialog.nupTableRows.Enabled)
-            dialog.txtTableWidth.Text = "100%"
+            dialog.txtTableWidth.Text = "100"
+            dialog.cboTableWidthUnits.Text = "%"
             dialog.txtTableBorderWidth.Text = ""
+            dialog.txtTableCSSRules.Text = "color: blue"
             dialog.cmdOK.PerformClick()
             Assert.Null(dialog.TableHTML)
         End Using
         Assert.Equal("100%", table.width)
+        Assert.Equal("color: blue", table.style.cssText)
         Assert.Contains("border", table.Removed)
     End Sub
 
@@ -41,12 +46,17 @@ Public Class DialogTests
     Public Class FakeTable
         Public ID, width, cellSpacing, cellPadding, border, bordercolor, bgcolor As String
         Public Removed As New List(Of String)
+        Public style As New FakeStyle()
         Public Function getattribute(ByVal name As String) As String
             Return CStr(CallByName(Me, name, CallType.Get))
         End Function
         Public Sub removeattribute(ByVal name As String)
             Removed.Add(name)
         End Sub
+    End Class
+
+    Public Class FakeStyle
+        Public cssText As String
     End Class
 
     <Fact>
@@ -106,6 +116,11 @@ Public Class DialogTests
             Assert.True(IO.File.Exists(IO.Path.Combine(store, "photo.png")))
             Assert.Single(IO.Directory.GetFiles(store, "photo_LinkedSame*.png"))
             Assert.Contains("FileExists", errors)
+            ' A relative address goes in as given; here only the missing engine stops it.
+            errors.Clear()
+            editor.Insert_Image("pictures/photo.png")
+            Assert.DoesNotContain("relative", String.Join(vbLf, errors))
+            Assert.Equal(2, IO.Directory.GetFiles(store).Length)
         End Using
         IO.Directory.Delete(source, True)
         IO.Directory.Delete(store, True)

@@ -16,9 +16,8 @@ Partial Public Class HTMLEditControl
         ' Walks from the end so that lengthening the string with an entity never shifts the
         ' positions of characters still to be visited.
         For i As Integer = Len(result) To 1 Step -1
-            ' Asc gives the ANSI code for the system code page, not the Unicode value. On a
-            ' Windows-1252 system "€" yields 128 and becomes "&#128;", where AscW would give 8364.
-            oc = Asc(Mid(result, i, 1))
+            ' AscW gives the Unicode value, whatever the system code page: "€" becomes "&#8364;".
+            oc = AscW(Mid(result, i, 1))
             Select Case oc
                 Case 32
                     nc = " "
@@ -73,9 +72,9 @@ ErrHandler:
                 s2 = s2 & "<tr>"
 
                 For Each column In cells
-                    ' Only characters above 127 are encoded; other characters, including markup
-                    ' characters, pass through unchanged.
-                    s2 = s2 & "<td>" & EncodeNonAscii(column) & "</td>"
+                    ' The cell is text: markup characters become entities, as for pasted text,
+                    ' and characters above 127 numeric references.
+                    s2 = s2 & "<td>" & EncodeNonAscii(EncodeHtml(column)) & "</td>"
                 Next
 
                 s2 = s2 & "</tr>"
@@ -108,9 +107,8 @@ ErrHandler:
         If imagefilename Is Nothing Then Return False
         Try
 
-            ' Under the default Option Compare Binary this comparison is case-sensitive, so
-            ' "photo.JPG" gives False.
-            Return Path.GetExtension(imagefilename) = ".jpg" OrElse Path.GetExtension(imagefilename) = ".jpeg" OrElse Path.GetExtension(imagefilename) = ".png"
+            ' The extension is compared in lower case, so "photo.JPG" counts too.
+            Return LCase(Path.GetExtension(imagefilename)) = ".jpg" OrElse LCase(Path.GetExtension(imagefilename)) = ".jpeg" OrElse LCase(Path.GetExtension(imagefilename)) = ".png"
         Catch
         End Try
     End Function

@@ -53,7 +53,7 @@ Partial Public Class HTMLEditControl
                 ' range.
                 If CObj(iHTMLDoc).selection.Type = "Text" Or CObj(iHTMLDoc).selection.Type = "None" Then
                     iObjRange = CType(CObj(iHTMLDoc).selection.createRange, mshtml.IHTMLTxtRange)
-                    If CObj(iObjRange).htmlText IsNot Nothing OrElse Len(CObj(iObjRange).htmlText) <> 0 Then
+                    If CObj(iObjRange).htmlText IsNot Nothing AndAlso Len(CObj(iObjRange).htmlText) <> 0 Then
                         'has selection
                         If insertWhere = ed_InsertType.ed_InsertAfterSelection Then
                             ' Collapsing to the end places the paste after the selection;
@@ -113,7 +113,9 @@ Partial Public Class HTMLEditControl
 
                 End If
             Catch ex As Exception
-
+                ' A failed insert still closes its undo step and is reported to the host.
+                EndUndoUnit()
+                RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(InsertAtCursor), ex.Message))
             End Try
 
         End If

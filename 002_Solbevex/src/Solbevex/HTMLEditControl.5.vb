@@ -59,7 +59,7 @@ Partial Public Class HTMLEditControl
 
                     End Try
 
-                    If Not (url.Scheme = Uri.UriSchemeHttp Or url.Scheme = Uri.UriSchemeHttps Or url.Scheme = Uri.UriSchemeFtp _
+                    If Not url.IsAbsoluteUri OrElse Not (url.Scheme = Uri.UriSchemeHttp Or url.Scheme = Uri.UriSchemeHttps Or url.Scheme = Uri.UriSchemeFtp _
                              Or url.Scheme = Uri.UriSchemeFile Or url.Scheme = Uri.UriSchemeMailto) Then
                         ' A relative href is resolved against the base address, so at least the
                         ' host and path are right.
@@ -112,19 +112,19 @@ Partial Public Class HTMLEditControl
                         .cboTarget.SelectedItem = link.GetAttribute("target")
                         If url.Scheme = Uri.UriSchemeFile Then 'file://
                             .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
-                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
+                            .TextBox1.Text = url.OriginalString.Substring(Len(.cboProtocol.SelectedItem))
                         ElseIf url.Scheme = Uri.UriSchemeFtp Then 'ftp://
                             .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
-                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
+                            .TextBox1.Text = url.OriginalString.Substring(Len(.cboProtocol.SelectedItem))
                         ElseIf url.Scheme = Uri.UriSchemeHttp Then 'http://
                             .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
-                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
+                            .TextBox1.Text = url.OriginalString.Substring(Len(.cboProtocol.SelectedItem))
                         ElseIf url.Scheme = Uri.UriSchemeHttps Then 'https://
                             .cboProtocol.SelectedItem = url.Scheme & Uri.SchemeDelimiter
-                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
+                            .TextBox1.Text = url.OriginalString.Substring(Len(.cboProtocol.SelectedItem))
                         ElseIf url.Scheme = Uri.UriSchemeMailto Then 'mailto:
                             .cboProtocol.SelectedItem = url.Scheme & ":"
-                            .TextBox1.Text = url.OriginalString.Replace(.cboProtocol.SelectedItem, Nothing)
+                            .TextBox1.Text = url.OriginalString.Substring(Len(.cboProtocol.SelectedItem))
                         Else
                             ' For other schemes the "://" form is used, so on return the address
                             ' is built from protocol, base and text instead.
@@ -190,6 +190,7 @@ Setup:
                             End If
                         Catch ex As Exception
                             RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
+                            EndUndoUnit()
                             Exit Sub
                         End Try
 
@@ -209,6 +210,7 @@ Setup:
                         End If
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
+                        EndUndoUnit()
                         Exit Sub
                     End Try
                 Else
@@ -274,6 +276,7 @@ Setup:
                         End If
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
+                        EndUndoUnit()
                         Exit Sub
                     End Try
 
@@ -314,11 +317,13 @@ Setup:
                             ' If the address is rejected, the anchor is replaced by the
                             ' selection's HTML, which unwraps it.
                             newLink.OuterHtml = selectedHtml
+                            EndUndoUnit()
                             Exit Sub
                         End Try
                         newLink.DomElement.removeAttribute(StringLookup.XjLScbqW3S(27492))
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
+                        EndUndoUnit()
                         Exit Sub
                     End Try
                 Else
@@ -351,11 +356,13 @@ Setup:
                             ' If the anchor link is rejected, it is unwrapped back to the
                             ' selection's HTML.
                             newLink.OuterHtml = selectedHtml
+                            EndUndoUnit()
                             Exit Sub
                         End Try
                         newLink.DomElement.removeAttribute(StringLookup.XjLScbqW3S(27492))
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
+                        EndUndoUnit()
                         Exit Sub
                     End Try
                 End If

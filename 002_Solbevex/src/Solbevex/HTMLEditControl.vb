@@ -36,9 +36,9 @@ Namespace Solbevex
 
                     ' Selection type "None" means nothing is selected, so there is nothing to cut.
                     ' copy_document raises its own pair of events under its own name before the
-                    ' delete runs.
+                    ' delete runs, and a copy that failed or was cancelled deletes nothing.
                     If _browser.Document.DomDocument.selection.type <> "None" Then
-                        copy_document()
+                        If Not copy_document() Then Return
                         _browser.Document.ExecCommand("Delete", False, True)
                         RefreshToolbarState()
                     End If
@@ -59,7 +59,7 @@ errorHandler:
 <System.Security.Permissions.SecurityPermission( _
   System.Security.Permissions.SecurityAction.LinkDemand, _
   Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)> _
-        Public Sub copy_document()
+        Public Function copy_document() As Boolean
             Dim cRange As IHTMLTxtRange
             Dim ctrlRange As IHTMLControlRange
             Dim cancel As Boolean
@@ -67,7 +67,7 @@ errorHandler:
             RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(NameOf(copy_document)))
             Dim args As New CancellableUserInteractionEventsArgs(NameOf(copy_document), cancel, Nothing)
             RaiseEvent CancellableUserInteraction(Me, args)
-            If args.Cancel Then Return
+            If args.Cancel Then Return False
             If Not _codeViewActive Then
                 If Not PropertyGrid1.ContainsFocus Then
                     If Not _browser.Document.DomDocument.selection.type = "None" Then
@@ -95,6 +95,8 @@ errorHandler:
             Else
                 RichTextBox1.Copy()
             End If
+            ' True tells a cut that the copy was made; a cancel or an error returns False.
+            copy_document = True
 
 ' The normal path and the error path both end here. Resume Next keeps a failing release from
 ' jumping back to errorHandler in a loop.
@@ -102,11 +104,11 @@ Handler:
             On Error Resume Next
             If cRange IsNot Nothing Then Marshal.ReleaseComObject(cRange)
             If ctrlRange IsNot Nothing Then Marshal.ReleaseComObject(ctrlRange)
-            Exit Sub
+            Exit Function
 errorHandler:
             RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(copy_document), ""))
             GoTo Handler
-        End Sub
+        End Function
 
         <Security.SecurityCriticalAttribute()> _
 <System.Security.Permissions.SecurityPermission( _
@@ -140,13 +142,12 @@ errorHandler:
                     ElseIf Clipboard.ContainsImage Then
                         Dim tempPath As String
                         If _basePath IsNot Nothing Then
-                            ' The name is only the millisecond field, 0-999. At 12:00:00.457 with
-                            ' _basePath "C:\docs\" this gives "C:\docs\457.png". _basePath is
-                            ' concatenated as is, and two pastes landing on the same millisecond
-                            ' write the same file.
-                            tempPath = _basePath & DateTime.Now.Millisecond.ToString & ".png"
+                            ' The name is a new GUID, so no earlier paste or other file in the
+                            ' folder is overwritten. _basePath is concatenated as is, so with
+                            ' "C:\docs\" this gives "C:\docs\<guid>.png".
+                            tempPath = _basePath & Guid.NewGuid().ToString("N") & ".png"
                         Else
-                            tempPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\" & DateTime.Now.Millisecond.ToString & ".png"
+                            tempPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\" & Guid.NewGuid().ToString("N") & ".png"
 
                         End If
 
@@ -191,9 +192,9 @@ errorHandler:
                             If _cleanPastedHtml Then
                                 Dim iStr As String
                                 If ClipboardHtml.FromClipboard(Me.Handle) IsNot Nothing Then
-                                    ' Each LF and each CR becomes its own <br>, so "a\r\nb"
-                                    ' becomes "a<br><br>b".
-                                    iStr = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, "<br>").Replace(ControlChars.Cr, "<br>")
+                                    ' Line breaks in the source are white space in HTML, so each LF
+                                    ' and each CR becomes a space, also inside a tag.
+                                    iStr = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, " ").Replace(ControlChars.Cr, " ")
                                 Else
                                     iStr = Clipboard.GetText(TextDataFormat.Html)
                                 End If
@@ -204,7 +205,7 @@ errorHandler:
                                 End If
                             Else
                                 Dim iStr As String
-                                iStr = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, "<br>").Replace(ControlChars.Cr, "<br>")
+                                iStr = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, " ").Replace(ControlChars.Cr, " ")
                                 If _isEnabled Then
                                     rTextRangeAsElement.InnerHtml = EncodeNonAscii(iStr)
                                 Else
@@ -214,7 +215,7 @@ errorHandler:
                             End If
                         Else
                             If ClipboardHtml.FromClipboard(Me.Handle) IsNot Nothing Then
-                                rTextRangeAsElement.InnerHtml = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, "<br>").Replace(ControlChars.Cr, "<br>")
+                                rTextRangeAsElement.InnerHtml = ClipboardHtml.FromClipboard(Me.Handle).GetFragment().Replace("<body ", Nothing).Replace(ControlChars.Lf, " ").Replace(ControlChars.Cr, " ")
                             Else
                                 rTextRangeAsElement.InnerHtml = Clipboard.GetText(TextDataFormat.Html)
                             End If
@@ -290,6 +291,8 @@ Handler:
             If cRange IsNot Nothing Then Marshal.ReleaseComObject(cRange)
             Exit Sub
 errorHandler:
+            ' A failure after BeginUndoUnit still closes the undo step.
+            EndUndoUnit()
             RaiseEvent OperationError(Me, New OperationErrorEventArgs(NameOf(paste_document), ""))
             GoTo Handler
         End Sub

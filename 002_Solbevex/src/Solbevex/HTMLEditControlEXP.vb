@@ -168,8 +168,8 @@ Partial Public Class HTMLEditControl
             End Try
         End If
         Try
-            ' Remote URIs are inserted as given, with no copy.
-            If Not ImageUri.IsUnc AndAlso Not ImageUri.IsFile Then
+            ' Remote and relative URIs are inserted as given, with no copy.
+            If Not ImageUri.IsAbsoluteUri OrElse (Not ImageUri.IsUnc AndAlso Not ImageUri.IsFile) Then
                 ' Then this is a remote Server
             Else
                 ' An empty base path leaves local images linked where they are.
