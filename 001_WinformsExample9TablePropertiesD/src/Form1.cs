@@ -54,7 +54,7 @@ namespace Winforms_Example_9___Table_Properties_Dialog
                 }
 
                 //fill in the values
-                var myDic = new Dictionary<string, string>();
+                var myDic = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
                 foreach (var myStyles in (O.Style ?? "").Split(';'))
                 {
                     try
@@ -62,12 +62,15 @@ namespace Winforms_Example_9___Table_Properties_Dialog
                         // Entries without a colon, such as the empty one after a trailing
                         // semicolon, throw and are skipped; a repeated property name also throws,
                         // so the first value wins.
-                        myDic.Add(myStyles.Split(':')[0], myStyles.Split(':')[1]);
+                        myDic.Add(myStyles.Split(':')[0].Trim(), myStyles.Split(':')[1].Trim());
                     }
                     catch (Exception ex)
                     {
                     }
                 }
+                // A background colour set by the style fills an empty colour box, so OK keeps it.
+                if (O2.txtTableBackgroundColor.Text == "" && myDic.ContainsKey("background-color"))
+                    O2.txtTableBackgroundColor.Text = myDic["background-color"];
             }
 
             O2.ShowDialog(this);

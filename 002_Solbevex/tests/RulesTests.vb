@@ -37,7 +37,10 @@ Public Class RulesTests
 
     <Fact>
     Public Sub ClipboardHtmlReadsTheOffsetsOfItsHeader()
+        IO.File.Delete("htmlclipboard.txt")
         Dim clip As New ClipboardHtml(ClipboardText("<html><body><b>bold</b></body></html>", "<b>bold</b>"))
+        ' Reading writes no file into the working folder.
+        Assert.False(IO.File.Exists("htmlclipboard.txt"))
         Assert.Equal("0.9", clip.GetVersion)
         Assert.Equal("<html><body><b>bold</b></body></html>", clip.GetHtml)
         Assert.Equal("<b>bold</b>", clip.GetFragment)
@@ -55,6 +58,12 @@ Public Class RulesTests
         Dim alignValues = Function(element As Type) ComponentModel.TypeDescriptor.GetProperties(element)("Align").Converter.GetStandardValues().Cast(Of String)()
         Assert.Equal(alignValues(GetType(Solbevex.HTML_P)), alignValues(GetType(Solbevex.HTML_Img)))
         Assert.Contains("center", alignValues(GetType(Solbevex.HTML_Img)))
+    End Sub
+
+    <Fact>
+    Public Sub AnImageSourceTypedInTheGridResolvesParentFoldersAgainstTheBase()
+        Dim image As New Solbevex.HTML_Img() With {.BaseURL = "http://example.org/site/pages/"}
+        Assert.Equal("http://example.org/site/img/a.png", image.ResolveUrl("../img/a.png"))
     End Sub
 
 End Class

@@ -54,17 +54,21 @@ Friend Class ClipboardHtml
             If NativeMethods.IsClipboardFormatAvailable(l_lClipboardFormat) _
             AndAlso NativeMethods.OpenClipboard(p_lHwnd) Then
 
-                l_hMem = NativeMethods.GetClipboardData(l_lClipboardFormat)
-                l_ptrData = NativeMethods.GlobalLock(l_hMem)
-                l_uSize = CType(NativeMethods.GlobalSize(l_hMem), UInteger)
+                ' The clipboard is unlocked and closed even when a read fails, so other programs
+                ' can use it again.
+                Try
+                    l_hMem = NativeMethods.GetClipboardData(l_lClipboardFormat)
+                    l_ptrData = NativeMethods.GlobalLock(l_hMem)
+                    l_uSize = CType(NativeMethods.GlobalSize(l_hMem), UInteger)
 
-                ReDim l_szData(l_uSize - 1)
+                    ReDim l_szData(l_uSize - 1)
 
-                Marshal.Copy(l_ptrData, l_szData, 0, CInt(l_uSize))
-                l_htmlClipboardString = Encoding.UTF8.GetString(l_szData)
-
-                Call NativeMethods.GlobalUnlock(l_hMem)
-                Call NativeMethods.CloseClipboard()
+                    Marshal.Copy(l_ptrData, l_szData, 0, CInt(l_uSize))
+                    l_htmlClipboardString = Encoding.UTF8.GetString(l_szData)
+                Finally
+                    Call NativeMethods.GlobalUnlock(l_hMem)
+                    Call NativeMethods.CloseClipboard()
+                End Try
 
             End If
         Catch
@@ -187,10 +191,6 @@ Friend Class ClipboardHtml
                     l_EndHTML = Integer.Parse(l_value)
 
                     Try
-                        Dim str As New IO.StreamWriter("htmlclipboard.txt")
-                        str.Write(_HTMLString)
-                        str.Close()
-
                         ' The HTML range is cut from the bytes that ConvertToUTF8 returns. Any
                         ' failure here is swallowed, which leaves _HTMLString as Nothing.
                         Dim arr As Byte() = ConvertToUTF8(p_htmlClipboardString)

@@ -36,7 +36,8 @@ Friend Class HTML_BaseElement
         End Try
 
 
-        Dim newString As String = line.Replace("../", "")
+        ' The Uri below resolves "../" steps against the base itself.
+        Dim newString As String = line
         Dim uriOther As New Uri(newString, UriKind.RelativeOrAbsolute)
 
         If Not uriOther.IsAbsoluteUri Then

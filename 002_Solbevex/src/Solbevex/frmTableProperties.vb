@@ -51,7 +51,7 @@ Friend Class frmTableProperties
             m_TableObject = Value
 
             ' The value must not be Nothing. It is used late bound and needs getattribute,
-            ' removeattribute and the attribute properties set below.
+            ' removeattribute, the attribute properties set below and style.cssText.
             txtTableID.Text = m_TableObject.getattribute("ID")
             txtTableWidth.Text = m_TableObject.getattribute("width")
             txtTableCellSpacing.Text = m_TableObject.getattribute("cellSpacing")
@@ -67,6 +67,7 @@ Friend Class frmTableProperties
             If txtTableBackgroundColor.Text <> Nothing Then
                 cmdBackColor.Tag = Color.FromName(txtTableBackgroundColor.Text)
             End If
+            txtTableCSSRules.Text = m_TableObject.style.cssText
 
             ' Don't allow changing the number of rows or columns in an existing
             ' table.  It gets confusing and will complicate the editor on the
@@ -154,7 +155,8 @@ Friend Class frmTableProperties
             .ID = txtTableID.Text
             ' An empty field removes the attribute instead of writing an empty value.
             If txtTableWidth.Text <> Nothing Then
-                .width = txtTableWidth.Text
+                ' As for a new table, the unit follows the number: 50 and % give 50%.
+                .width = txtTableWidth.Text & cboTableWidthUnits.Text
             Else
                 .removeattribute("width")
             End If
@@ -183,6 +185,7 @@ Friend Class frmTableProperties
             Else
                 .removeattribute("bgcolor")
             End If
+            .style.cssText = txtTableCSSRules.Text
         End With
 
     End Sub
