@@ -69,6 +69,25 @@ Public Class PickerAndSettingsTests
     End Sub
 
     <Fact>
+    Public Sub AHostsSwitchToAShorterPaletteClearsAPointedCellBeyondIt()
+        Using form As New Form(), editor As New HTMLEditControl()
+            form.Controls.Add(editor)
+            form.Show()
+            editor.tsbForeColor.ShowDropDown()
+            Dim grid = editor.tsbForeColor.GetPaletteGrid()
+            Application.DoEvents()
+            ' Pointing at the third row's fifth cell (index 20) selects it.
+            Cursor.Position = grid.PointToScreen(New Point(grid.CellSpacing + 4 * (grid.CellWidth + grid.CellSpacing) + 3, grid.CellSpacing + 2 * (grid.CellHeight + grid.CellSpacing) + 3))
+            Raise(grid, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
+            Assert.Equal(Color.FromArgb(0, 255, 0), grid.SelectedColor)
+            editor.tsbForeColor.InitialPalette = Palettes.PaletteKind.Standard
+            ' Left from no selection goes to the last of the sixteen colours.
+            GetType(ColorPalette.PaletteControl).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New Message(), Keys.Left})
+            Assert.Equal(Color.White, grid.SelectedColor)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheFontBoxOffersTheInstalledFontsUntilTheHostSetsItsList()
         Using editor As New HTMLEditControl()
             Assert.Equal(FontFamily.Families.Select(Function(family) family.Name), editor.FontToolStripComboBox.Items.Cast(Of String)())
@@ -90,10 +109,13 @@ Public Class PickerAndSettingsTests
             Application.DoEvents()
             ' Over the third column of the second row.
             Dim pointer As New Point(2 + 2 * (grid.ItemWidth + grid.ItemSpacing) + 3, 2 + (grid.ItemHeight + grid.ItemSpacing) + 3)
+            Dim highlighted As New List(Of String)
+            AddHandler editor.TableOptionsToolStripMenuItem.ColorHighlighted, Sub(s, e) highlighted.Add(e.Row & " x " & e.Column)
             Raise(grid, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pointer.X, pointer.Y, 0))
             Using canvas As New Bitmap(grid.Width, grid.Height), g = Graphics.FromImage(canvas)
                 Raise(grid, "OnPaint", New PaintEventArgs(g, grid.ClientRectangle))
             End Using
+            Assert.Equal("2 x 3", highlighted.Last())
             ' The pick reaches InsertTable, whose document Mono doesn't have.
             Dim engine = Assert.Throws(Of TargetInvocationException)(Sub() Raise(grid, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, pointer.X, pointer.Y, 0)))
             Assert.Contains("InsertTable", engine.InnerException.StackTrace)

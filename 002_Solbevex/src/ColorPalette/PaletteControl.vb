@@ -195,8 +195,9 @@ Namespace ColorPalette
         End Sub
 
         ''' <summary>
-        ''' Clears and refills the list, so any selected index now points into the new palette;
-        ''' callers follow up with RecalculateLayout to resize the grid.
+        ''' Clears and refills the list, so a selected index now points into the new palette, or is
+        ''' cleared when the new palette is shorter; callers follow up with RecalculateLayout to
+        ''' resize the grid.
         ''' </summary>
         Protected Sub LoadPalette()
             Me._colors.Clear()
@@ -236,6 +237,7 @@ Namespace ColorPalette
                     ' drop-down scrolls within its visible rows.
                     Me.AddWebColors(64)
             End Select
+            If Me._selectedIndex >= Me._colors.Count Then Me._selectedIndex = -1
         End Sub
 
         ''' <summary>

@@ -113,6 +113,7 @@ Friend Class PaletteControl
         Dim r3 As Rectangle
         Dim CRow As Integer
         Dim CCol As Integer
+        Dim lastRow As Integer = mSR, lastCol As Integer = mSC
         ' With a full repaint the clip starts at 0,0, so r3 runs from the top-left corner to the
         ' pointer and every cell up to the pointer is drawn red.
         r3 = New Rectangle(e.ClipRectangle.X, e.ClipRectangle.Y, mMoveloc.X, mMoveloc.Y)
@@ -143,6 +144,8 @@ Friend Class PaletteControl
                 End If
             Next 'CRow 
         Next 'CCol 
+        ' A new cell under the pointer is announced as the highlighted value.
+        If mSR <> lastRow Or mSC <> lastCol Then RaiseEvent ValueChanged(Me, New CellSelectedEventArgs With {.Row = mSR, .Column = mSC})
         MyBase.OnPaint(e)
     End Sub
 

@@ -51,7 +51,9 @@ Namespace ColorPalette.Controls
                 If Not value.Contains("Empty") Then
 
                     If value.Contains("{") Then
-                        _color = Color.FromArgb(CInt(value))
+                        ' The getter's "{r,g,b}" form.
+                        Dim parts() As String = value.Trim("{"c, "}"c).Split(","c)
+                        _color = Color.FromArgb(CInt(parts(0)), CInt(parts(1)), CInt(parts(2)))
                     Else
                         ' An unknown name gives a color whose ARGB value is zero.
                         _color = Color.FromName(value)

@@ -43,7 +43,10 @@ Namespace ColorPalette.Controls
 				' repaint below still runs.
 				If Not (value.Contains(StringResources.StringLookup.GetString(5002))) Then
 					If (value.Contains(StringResources.StringLookup.GetString(4972))) Then
-						_selectedColor = Color.FromArgb(CInt(value))
+						' The getter's form: the three channels between its opening and closing marks.
+						Dim opening As Integer = Len(StringResources.StringLookup.GetString(4978))
+						Dim parts() As String = value.Substring(opening, value.Length - opening - Len(StringResources.StringLookup.GetString(4996))).Split(New String() {StringResources.StringLookup.GetString(4990)}, StringSplitOptions.None)
+						_selectedColor = Color.FromArgb(CInt(parts(0)), CInt(parts(1)), CInt(parts(2)))
 					Else
 						_selectedColor = Color.FromName(value)
 					End If
