@@ -14,8 +14,8 @@ Partial Public Class HTMLEditControl
 
         Select Case e.ClickedItem.Text
             Case "Cut"
-            Case "Copy"
                 RemoveParentElement(sender, Nothing)
+            Case "Copy"
             Case "Paste"
                 OnInsertTable(sender, Nothing)
         End Select
@@ -324,14 +324,14 @@ Partial Public Class HTMLEditControl
     ''' </summary>
     Private Function GetDimensionFromParents(ByVal tagName As String, ByVal element As Object) As Integer
 
-        If element Is Nothing Then Return 0 Else If element.parent.tagName = "body" Then Return 0
+        If element Is Nothing Then Return 0 Else If element.TagName.ToLower = "body" Then Return 0
 
-        If element.parent.tagName <> tagName.ToLower Then
+        If element.TagName.ToLower <> tagName.ToLower Then
             Return GetDimensionFromParents(tagName, element.Parent)
         ElseIf tagName.ToLower = "td" Then
-            Return element.width
+            Return element.DomElement.width
         ElseIf tagName.ToLower = "tr" Then
-            Return element.height
+            Return element.DomElement.height
         Else
             Return 0
         End If

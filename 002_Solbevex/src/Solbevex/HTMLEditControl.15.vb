@@ -5,7 +5,7 @@ Namespace Solbevex
         Partial Friend Class HighlightContext
 
             Friend ShowAllSuggestions As Boolean
-            Private ReplacementTable As Hashtable
+            Private ReplacementTable As New Hashtable
             Friend HighlightPending As Boolean
             Private LanguageTag As String
             Private DialogLeft As Integer

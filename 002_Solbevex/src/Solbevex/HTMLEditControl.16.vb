@@ -109,9 +109,9 @@ Partial Public Class HTMLEditControl
             ' branch below runs.
             SpellCheckHandler?.Invoke(NotifyKind.InsertingHTMLAndText, SelectionRange.text, ResultCode, sResultHTML, UserAction, ResultHTML)
 
-            ' A zero result, or user action 2 or 3, only removes an overlapping highlight. In that
-            ' case no return value is set.
-            If ResultCode = 0 Or UserAction = 2 Or UserAction = 3 Then
+            ' A zero result only removes an overlapping highlight. In that case no return value is
+            ' set.
+            If ResultCode = 0 Then
                 CheckHighlight(pStart, pEnd, True)
             Else
                 If UserAction = 2 Then

@@ -74,7 +74,7 @@ Partial Public Class HTMLEditControl
             'create rendering style object
             sStyle = _htmlDocument4.createRenderStyle(Nothing)
             sStyle.textDecoration = "underline"
-            sStyle.textDecorationStyle = OleColorToHtmlOrDefault(CInt(rangCurrent.queryCommandValue("ForeThemeColor")))
+            sStyle.textBackgroundColor = OleColorToHtmlOrDefault(CInt(rangCurrent.queryCommandValue("ForeThemeColor")))
             sStyle.textDecorationColor = OleColorToHtml(CInt(rangCurrent.queryCommandValue("ForeColor")))
             sStyle.fontVariant = "small-caps"
             sStyle.behavior = "url(spellcheck.htc)"
@@ -409,7 +409,8 @@ ErrHandler:
                     Exit Property
                 End Try
 
-                _isReady = True
+                ' GetChecker reports its own failures and returns Nothing, and then no checker is ready.
+                _isReady = _activeChecker IsNot Nothing
             End Set
         End Property
 

@@ -119,6 +119,8 @@ Partial Public Class HTMLEditControl
 
                                 suggestions = _activeChecker.Suggest(misspelled)
 
+                                ' Each error's suggestions start a new list.
+                                suggestionList.Clear()
                                 Dim count As Integer = 0
                                 Do
                                     Dim suggestion As String
@@ -129,8 +131,6 @@ Partial Public Class HTMLEditControl
                                     If fetched <> 1 Then
                                         Exit Do
                                     End If
-                                    ' suggestionList is never cleared, so suggestions from every
-                                    ' error in input build up in one separated list.
                                     suggestionList.Append(suggestion & StringResources.StringLookup.XjLScbqW3S(10272))
                                     count += 1
                                 Loop

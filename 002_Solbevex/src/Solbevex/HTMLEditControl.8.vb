@@ -212,10 +212,12 @@ Partial Public Class HTMLEditControl
             Catch
             End Try
 
+            ' The browser's codes 1, 2 and 4 (left, right, middle) are MouseButtons' bits shifted
+            ' down by 20: 1 * Left is Left, 2 * Left is Right and 4 * Left is Middle.
             Dim t As Int32 = objEvent.Button
             Dim index As Int32 = 0
             MyBase.OnMouseDown(New MouseEventArgs( _
-                CType(t, MouseButtons), index, _browser.GetCursorPosition().X, _browser.GetCursorPosition().Y, 0))
+                CType(t * MouseButtons.Left, MouseButtons), index, _browser.GetCursorPosition().X, _browser.GetCursorPosition().Y, 0))
             Dim eventPre As UserInteractionEventHandler = UserInteractionEvent
             If eventPre IsNot Nothing Then
                 eventPre(Me, New UserInteractionEventsArgs("T_Mouse"))

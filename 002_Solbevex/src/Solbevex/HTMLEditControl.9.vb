@@ -107,13 +107,12 @@ ReleaseObjects:
         ' Pointers never created are still Nothing, and their failed release must not stop the
         ' releases after it.
         On Error Resume Next
+        ' The markup and display services are the document's one wrapper, released once.
         Marshal.ReleaseComObject(MarkupSvc)        'Release COM objects
         Marshal.ReleaseComObject(BegSelectMarkup)
         Marshal.ReleaseComObject(EndSelectMarkup)
         Marshal.ReleaseComObject(LocationRange)
         Marshal.ReleaseComObject(CurrentCaret)
-        Marshal.ReleaseComObject(DisplaySvc)
-        Marshal.ReleaseComObject(MarkupSvc)
         Marshal.ReleaseComObject(SelectAnchor)
         Exit Sub
 HandleError:
@@ -145,13 +144,11 @@ HandleError:
         SelectAnchor.MoveToMarkupPointer(CaretPosition, Nothing)
 
 ReleaseObjects:
-        'And release all the com stuff
+        'And release all the com stuff; the markup and display services are the document's one wrapper
         On Error Resume Next
         Marshal.ReleaseComObject(MarkupSvc)
         Marshal.ReleaseComObject(CaretPosition)
         Marshal.ReleaseComObject(CurrentCaret)
-        Marshal.ReleaseComObject(DisplaySvc)
-        Marshal.ReleaseComObject(MarkupSvc)
         Marshal.ReleaseComObject(SelectAnchor)
         Exit Sub
 HandleError:
@@ -200,8 +197,8 @@ HandleError:
             Dim button As Integer = o.button
             Dim clicks As Integer = 0
             Dim CancelArgs As CancellableUserInteractionEventsArgs
-            'Pass on the mouseup event to the base control
-            MyBase.OnMouseUp(New MouseEventArgs(CType(button, MouseButtons), clicks, _browser.GetCursorPosition.X, _browser.GetCursorPosition.Y, 0))
+            'Pass on the mouseup event to the base control; the browser's code times Left is the button
+            MyBase.OnMouseUp(New MouseEventArgs(CType(button * MouseButtons.Left, MouseButtons), clicks, _browser.GetCursorPosition.X, _browser.GetCursorPosition.Y, 0))
             If UserInteractionEvent IsNot Nothing Then
                 UserInteractionEvent.Invoke(Me, New UserInteractionEventsArgs(USER_PREVIEWCLICK))
             End If
