@@ -61,6 +61,20 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub TheNumericBoxDropsTypedLetters()
+        Using form As New Form(), box As New Solbevex.NumericTextBox()
+            form.Controls.Add(box)
+            form.Show()
+            ' Each character as the window receives it when typed.
+            For Each c In "a1b2"
+                Dim typed = Message.Create(box.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)
+                GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {typed})
+            Next
+            Assert.Equal("12", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnImageSourceTypedInTheGridResolvesParentFoldersAgainstTheBase()
         Dim image As New Solbevex.HTML_Img() With {.BaseURL = "http://example.org/site/pages/"}
         Assert.Equal("http://example.org/site/img/a.png", image.ResolveUrl("../img/a.png"))

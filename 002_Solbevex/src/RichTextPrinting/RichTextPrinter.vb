@@ -109,7 +109,9 @@ Class RichTextPrinter
         Dim wpar As IntPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(cf))
         Marshal.StructureToPtr(cf, wpar, False)
         Dim res As IntPtr = NativeMethods.SendMessage(rtb.Handle, EM_SETCHARFORMAT, SCF_SELECTION, wpar)
-        Return (CType(res, Int32) = 0)
+        Marshal.FreeCoTaskMem(wpar)
+        ' The control answers nonzero when the format was set.
+        Return (CType(res, Int32) <> 0)
     End Function
     Public Shared Function SetStartIndent(ByVal rtb As RichTextBox, ByVal ptSize As Int32) As Boolean
         Dim cf As New CharFormat
@@ -119,7 +121,9 @@ Class RichTextPrinter
         Dim wpar As IntPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(cf))
         Marshal.StructureToPtr(cf, wpar, False)
         Dim res As IntPtr = NativeMethods.SendMessage(rtb.Handle, EM_SETCHARFORMAT, SCF_SELECTION, wpar)
-        Return (CType(res, Int32) = 0)
+        Marshal.FreeCoTaskMem(wpar)
+        ' The control answers nonzero when the format was set.
+        Return (CType(res, Int32) <> 0)
     End Function
     Public Function SetBold(ByVal bold As Boolean) As Boolean
         Return SetInlineFormating(CFM_BOLD, If(bold, CFE_BOLD, 0))
@@ -138,7 +142,8 @@ Class RichTextPrinter
         Dim wpar As IntPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(cf))
         Marshal.StructureToPtr(cf, wpar, False)
         Dim res As IntPtr = NativeMethods.SendMessage(_richTextBox.Handle, EM_SETCHARFORMAT, SCF_SELECTION, wpar)
-        Return (CInt(res) = 0)
+        Marshal.FreeCoTaskMem(wpar)
+        Return (CInt(res) <> 0)
     End Function
     Private Const EM_SETCHARFORMAT As Int32 = WM_USER + 68
     Private Const CFE_BOLD As UInt32 = &H1

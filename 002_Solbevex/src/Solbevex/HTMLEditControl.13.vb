@@ -75,7 +75,7 @@ Partial Public Class HTMLEditControl
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs(Resources.FileErrorHeader, Resources.TempFileExists))
                         Try
 
-                            Dim ss As String = Path.Combine(imagedir, Path.GetFileNameWithoutExtension(Filename) & "_copy_" & Date.Now.ToString("mmddyyyyhhss") & Path.GetExtension(Filename))
+                            Dim ss As String = Path.Combine(imagedir, Path.GetFileNameWithoutExtension(Filename) & "_copy_" & Date.Now.ToString("MMddyyyyHHmmss") & Path.GetExtension(Filename))
                             File.Copy(Filename, ss)
                             BeginUndoUnit()
                             _browser.Document.DomDocument.selection.focus()

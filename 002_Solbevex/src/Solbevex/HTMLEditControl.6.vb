@@ -458,7 +458,7 @@ Namespace Solbevex
 
         <System.Security.SecurityCritical()>
         <SecurityPermission(SecurityAction.LinkDemand, Flags:=SecurityPermissionFlag.UnmanagedCode)>
-        Private Function FindBrowserChildWindow(ByVal hWnd As IntPtr, ByRef lParam As IntPtr) As Long
+        Private Function FindBrowserChildWindow(ByVal hWnd As IntPtr, ByVal lParam As IntPtr) As Long
             ' Any failure falls through and returns 0, the same value as a match.
             On Error Resume Next
             Dim className As New System.Text.StringBuilder("", 256)

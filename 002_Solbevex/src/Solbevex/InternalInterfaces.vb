@@ -15,17 +15,20 @@ Namespace Solbevex
     End Enum
 
     ''' <summary>
-    ''' The engine calls these methods by vtable slot in declared order, so adding, removing or
-    ''' reordering members makes calls land on the wrong native method.
+    ''' The engine calls these methods by vtable slot in declared order, so every native method
+    ''' stands here in its place; the results come back through ByRef parameters.
     ''' </summary>
-    <ComImport, Guid("3050f69e-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> Interface IDisplayServices
-        Sub CreateDisplayPointer(ByVal ppDispPointer As IDisplayPointer)
-        Sub GetCaret(ByVal ppCaret As IHTMLCaret)
-        Sub HasFlowLayout(ByVal plElement As IHTMLElement, ByVal pfHasFlowLayout As Integer)
+    <ComImport, Guid("3050f69d-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> Interface IDisplayServices
+        Sub CreateDisplayPointer(<Out> ByRef ppDispPointer As IDisplayPointer)
+        Sub TransformRect(ByRef pRect As tagRect, ByVal eSource As Integer, ByVal eDestination As Integer, ByVal pIElement As IHTMLElement)
+        Sub TransformPoint(ByRef pPoint As Point, ByVal eSource As Integer, ByVal eDestination As Integer, ByVal pIElement As IHTMLElement)
+        Sub GetCaret(<Out> ByRef ppCaret As IHTMLCaret)
+        Sub GetComputedStyle(ByVal pPointer As IMarkupPointer, <Out> ByRef ppComputedStyle As Object)
         Sub ScrollRectIntoView(ByVal plElement As IHTMLElement, ByVal rect As tagRect)
+        Sub HasFlowLayout(ByVal plElement As IHTMLElement, <Out> ByRef pfHasFlowLayout As Integer)
 
         Structure tagRect
-            Dim top, left, right, bottom As Long
+            Dim left, top, right, bottom As Integer
         End Structure
     End Interface
 
@@ -38,10 +41,10 @@ Namespace Solbevex
     End Interface
 
     ''' <summary>
-    ''' As a dual interface, calls can go through vtable slots in declared order or through dispatch
-    ''' ids, so both the member order and the DispId values must stay as they are.
+    ''' Only some of the engine's members are declared, so calls go through IDispatch, by DispId
+    ''' where one is given and by name otherwise, never by vtable slot.
     ''' </summary>
-    <ComImport, InterfaceType(ComInterfaceType.InterfaceIsDual), Guid("3050f1ff-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> Interface IHTMLElement
+    <ComImport, InterfaceType(ComInterfaceType.InterfaceIsIDispatch), Guid("3050f1ff-98b5-11cf-bb82-00aa00bdce0b"), ComVisible(True), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> Interface IHTMLElement
         <DispId(-2147417611)> Function setAttribute(<MarshalAs(UnmanagedType.BStr)> ByVal strAttributeName As String, ByVal AttributeValue As Object, ByVal lFlags As Integer) As Object
         Property innerHTML() As <MarshalAs(UnmanagedType.BStr)> String
         Property innerText() As <MarshalAs(UnmanagedType.BStr)> String
@@ -56,7 +59,7 @@ Namespace Solbevex
     ''' engine's.
     ''' </summary>
     <System.Runtime.InteropServices.ComImport(), _
-    System.Runtime.InteropServices.Guid("3050f220-98b5-11cf-bb82-00aa00bdce0b"), _
+    System.Runtime.InteropServices.Guid("3050f1da-98b5-11cf-bb82-00aa00bdce0b"), _
     System.Runtime.InteropServices.InterfaceType(ComInterfaceType.InterfaceIsIDispatch), _
     System.Runtime.InteropServices.ComVisibleAttribute(True)> _
     Interface IHTMLAnchorElement
@@ -66,8 +69,13 @@ Namespace Solbevex
         Property target() As <MarshalAs(UnmanagedType.BStr)> String
     End Interface
 
-    <System.Runtime.InteropServices.GuidAttribute("3050f21e-98b5-11cf-bb82-00aa00bdce0b"), _
-    System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown), _
+    ''' <summary>
+    ''' Like the anchor interface, it holds one of the engine's members and is called through
+    ''' IDispatch.
+    ''' </summary>
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+    System.Runtime.InteropServices.GuidAttribute("3050f21e-98b5-11cf-bb82-00aa00bdce0b"), _
+    System.Runtime.InteropServices.InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIDispatch), _
     System.Runtime.InteropServices.ComVisibleAttribute(True), _
     System.Runtime.InteropServices.TypeLibTypeAttribute(TypeLibTypeFlags.FDispatchable)> _
     Interface IHTMLTable

@@ -11,5 +11,13 @@ Class NumericTextBox
             Return False
         End If
     End Function
+
+    ''' <summary>
+    ''' A typed character that IsInputChar refuses is dropped before it reaches the text.
+    ''' </summary>
+    Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+        If Not IsInputChar(e.KeyChar) Then e.Handled = True
+        MyBase.OnKeyPress(e)
+    End Sub
 End Class
 End Namespace

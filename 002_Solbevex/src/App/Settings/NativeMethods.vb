@@ -75,7 +75,7 @@ Module NativeMethods
     ''' stay referenced while EnumChildWindows runs, because the enumeration finishes before it
     ''' returns.
     ''' </summary>
-    Friend Delegate Function EnumChildCallback(hWnd As IntPtr, ByRef lParam As IntPtr) As Boolean
+    Friend Delegate Function EnumChildCallback(hWnd As IntPtr, lParam As IntPtr) As Boolean
 
     <DllImport("user32", EntryPoint:="EnumChildWindows", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
     Friend Function EnumChildWindows(p0 As IntPtr, p1 As EnumChildCallback, p2 As Integer) As Boolean
@@ -84,12 +84,12 @@ Module NativeMethods
     ''' <summary>
     ''' The second handle is the child to search after. Zero starts at the first child.
     ''' </summary>
-    <DllImport("user32", EntryPoint:="FindWindowEx", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
+    <DllImport("user32", EntryPoint:="FindWindowExA", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
     Friend Function FindWindowEx(p0 As IntPtr, p1 As IntPtr, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p2 As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p3 As String) As IntPtr
     End Function
 
     <DllImport("user32", EntryPoint:="SetFocus", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-    Friend Function SetFocus(p0 As Long) As Long
+    Friend Function SetFocus(p0 As IntPtr) As IntPtr
     End Function
 
     ''' <summary>
@@ -113,7 +113,7 @@ Module NativeMethods
     End Function
 
     <DllImport("user32", EntryPoint:="GetActiveWindow", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-    Friend Function GetActiveWindow() As Long
+    Friend Function GetActiveWindow() As IntPtr
     End Function
 
     ''' <summary>
@@ -466,6 +466,7 @@ Module NativeMethods
         <PreserveSig>
         Function SendData(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDataObject, <[In], MarshalAs(UnmanagedType.Bool)> p1 As Boolean, <[In], MarshalAs(UnmanagedType.U4)> p2 As UInteger) As Integer
 
+        <PreserveSig>
         Function GetData(<[In], MarshalAs(UnmanagedType.U4)> p0 As UInteger, <Out, MarshalAs(UnmanagedType.Interface)> ByRef p1 As IDataObject) As Integer
 
         <PreserveSig>

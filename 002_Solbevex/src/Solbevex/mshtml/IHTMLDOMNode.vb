@@ -3,8 +3,8 @@ Imports System.Runtime.InteropServices
 
 Namespace Solbevex.mshtml
 ''' <summary>
-''' No InterfaceType is set, so calls use vtable slots and the member order must match the native
-''' interface.
+''' No InterfaceType is set, so calls use vtable slots and the members stand in the native
+''' interface's order.
 ''' </summary>
 <ComImport, Guid("3050F5DA-98B5-11CF-BB82-00AA00BDCE0B")>
 Friend Interface IHTMLDOMNode
@@ -14,19 +14,9 @@ Friend Interface IHTMLDOMNode
     ''' </summary>
     <DispId(-2147417066)> ReadOnly Property nodeType As Integer
     <DispId(-2147417065)> ReadOnly Property parentNode As IHTMLDOMNode
+    <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417064)> Function hasChildNodes() As Boolean
     <DispId(-2147417063)> ReadOnly Property childNodes() As Object
     <DispId(-2147417062)> ReadOnly Property attributes() As Object
-    <DispId(-2147417038)> ReadOnly Property nodeName() As String
-    <DispId(-2147417037)> Property nodeValue As <MarshalAs(UnmanagedType.AsAny)> Object
-    ''' <summary>
-    ''' firstChild and lastChild are Nothing when there are no children. The siblings are Nothing at
-    ''' either end.
-    ''' </summary>
-    <DispId(-2147417036)> ReadOnly Property firstChild() As IHTMLDOMNode
-    <DispId(-2147417035)> ReadOnly Property lastChild() As IHTMLDOMNode
-    <DispId(-2147417034)> ReadOnly Property previousSibling() As IHTMLDOMNode
-    <DispId(-2147417033)> ReadOnly Property nextSibling() As IHTMLDOMNode
-    <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417064)> Function hasChildNodes() As Boolean
     <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417061)> Function insertBefore() As <MarshalAs(UnmanagedType.Interface)> IHTMLDOMNode
     ''' <summary>
     ''' oChild must be a direct child of this node. The removed node is returned and can be inserted
@@ -46,5 +36,15 @@ Friend Interface IHTMLDOMNode
     <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417044)> Function swapNode() As <MarshalAs(UnmanagedType.Interface)> IHTMLDOMNode
     <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417045)> Function replaceNode() As <MarshalAs(UnmanagedType.Interface)> IHTMLDOMNode
     <MethodImpl(MethodImplOptions.InternalCall), DispId(-2147417039)> Function appendChild() As <MarshalAs(UnmanagedType.Interface)> IHTMLDOMNode
+    <DispId(-2147417038)> ReadOnly Property nodeName() As String
+    <DispId(-2147417037)> Property nodeValue As Object
+    ''' <summary>
+    ''' firstChild and lastChild are Nothing when there are no children. The siblings are Nothing at
+    ''' either end.
+    ''' </summary>
+    <DispId(-2147417036)> ReadOnly Property firstChild() As IHTMLDOMNode
+    <DispId(-2147417035)> ReadOnly Property lastChild() As IHTMLDOMNode
+    <DispId(-2147417034)> ReadOnly Property previousSibling() As IHTMLDOMNode
+    <DispId(-2147417033)> ReadOnly Property nextSibling() As IHTMLDOMNode
 End Interface
 End Namespace

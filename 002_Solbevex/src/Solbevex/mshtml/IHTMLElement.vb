@@ -18,7 +18,7 @@ Friend Interface IHTMLElement
     <DispId(-2147417609)> Function removeAttribute(strAttributeName As String, Optional lFlags As Integer = 1) As Boolean
     <DispId(-2147417111)> Property className As String
     <DispId(-2147417110)> Property id As String
-    <DispId(-2147417108)> Property tagName As String
+    <DispId(-2147417108)> ReadOnly Property tagName As String
     ''' <summary>
     ''' Nothing for the root element and for an element that is not in the tree.
     ''' </summary>

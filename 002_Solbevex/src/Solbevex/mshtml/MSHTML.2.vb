@@ -30,9 +30,6 @@ Namespace Solbevex.mshtml
     <ComImport(), Guid("3050F25A-98B5-11CF-BB82-00AA00BDCE0B")>
     Friend Interface IHTMLSelectionObject
 
-        <DispId(1004)>
-        ReadOnly Property type As String
-
         <DispId(1001)>
         Function createRange() As <MarshalAs(UnmanagedType.IDispatch)> Object
 
@@ -45,6 +42,9 @@ Namespace Solbevex.mshtml
 
         <DispId(1003)>
         Sub clear()
+
+        <DispId(1004)>
+        ReadOnly Property type As String
 
     End Interface
     ''' <summary>

@@ -168,7 +168,7 @@ Namespace Solbevex.mshtml
 		Sub GetPointers()
 	End Interface
 
-    <ComImportAttribute(), GuidAttribute("3050F5F9-98B5-11CF-BB82-00AA00BDCE0B"), InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIDispatch)>
+    <ComImportAttribute(), GuidAttribute("3050F5F9-98B5-11CF-BB82-00AA00BDCE0B"), InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown)>
 	Friend Interface IMarkupContainer
 		Sub OwningDoc(<Out(), MarshalAs(UnmanagedType.[Interface])> ByRef ppDoc As IHTMLDocument2)
 	End Interface
