@@ -48,7 +48,7 @@ Public Class PickerAndSettingsTests
     End Sub
 
     <Fact>
-    Public Sub AColourPickClosesTheDropDownAndReachesTheEditor()
+    Public Sub AColourPickClosesTheDropDownAndReachesTheEditorAndAPaletteSwitchClearsIt()
         Using form As New Form(), editor As New HTMLEditControl()
             form.Controls.Add(editor)
             form.Show()
@@ -57,31 +57,18 @@ Public Class PickerAndSettingsTests
             Application.DoEvents()
             Dim picked As New List(Of Color)
             AddHandler editor.tsbForeColor.DropDown.Closed, Sub(s, e) picked.Add(editor.tsbForeColor.SelectedColor)
-            ' The fifth cell of the third row: web colour 2 * 8 + 4.
+            ' The fifth cell of the third row: web colour 2 * 8 + 4, selected as the pointer reaches it.
             Cursor.Position = grid.PointToScreen(New Point(grid.CellSpacing + 4 * (grid.CellWidth + grid.CellSpacing) + 3, grid.CellSpacing + 2 * (grid.CellHeight + grid.CellSpacing) + 3))
+            Raise(grid, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
             ' The colour then goes to the engine, which Mono doesn't have.
             Dim engine = Assert.Throws(Of TargetInvocationException)(Sub() Raise(grid, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             Assert.Contains("OnForeColorChanged", engine.InnerException.StackTrace)
             Assert.Equal({Color.FromArgb(0, 255, 0)}, picked)
             Assert.Equal(Color.FromArgb(0, 255, 0), editor.tsbForeColor.SelectedColor)
             Assert.False(editor.tsbForeColor.DropDown.Visible)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub AHostsSwitchToAShorterPaletteClearsAPointedCellBeyondIt()
-        Using form As New Form(), editor As New HTMLEditControl()
-            form.Controls.Add(editor)
-            form.Show()
-            editor.tsbForeColor.ShowDropDown()
-            Dim grid = editor.tsbForeColor.GetPaletteGrid()
-            Application.DoEvents()
-            ' Pointing at the third row's fifth cell (index 20) selects it.
-            Cursor.Position = grid.PointToScreen(New Point(grid.CellSpacing + 4 * (grid.CellWidth + grid.CellSpacing) + 3, grid.CellSpacing + 2 * (grid.CellHeight + grid.CellSpacing) + 3))
-            Raise(grid, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
-            Assert.Equal(Color.FromArgb(0, 255, 0), grid.SelectedColor)
+            ' A host's switch to the sixteen standard colours clears the selected cell beyond
+            ' them, so Left from no selection goes to the last one.
             editor.tsbForeColor.InitialPalette = Palettes.PaletteKind.Standard
-            ' Left from no selection goes to the last of the sixteen colours.
             GetType(ColorPalette.PaletteControl).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New Message(), Keys.Left})
             Assert.Equal(Color.White, grid.SelectedColor)
         End Using
