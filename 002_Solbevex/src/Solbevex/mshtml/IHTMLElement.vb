@@ -3,11 +3,11 @@ Imports System.Runtime.InteropServices
 
 Namespace Solbevex.mshtml
 ''' <summary>
-''' The GUID is the native interface ID used when a DOM object is cast to this type. No
-''' InterfaceType is set, so calls go through vtable slots. Members must keep this exact order:
-''' inserting or moving one shifts every later call.
+''' The GUID is the native interface ID used when a DOM object is cast to this type. Calls go
+''' through IDispatch by each member's DispId, because a read-write property here declares its
+''' getter before its setter, the other way round from the engine's vtable.
 ''' </summary>
-<ComImport(), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable), Guid("3050F1FF-98B5-11CF-BB82-00AA00BDCE0B")>
+<ComImport(), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable), Guid("3050F1FF-98B5-11CF-BB82-00AA00BDCE0B")>
 Friend Interface IHTMLElement
     ''' <summary>
     ''' The flag defaults differ. With 1, setAttribute and removeAttribute match the name
