@@ -30,7 +30,6 @@ Class HtmlSpellChecker
             tBodyWords = GetWordAtOffset(iWordIndex, 1, e)
             Do While tBodyWords IsNot Nothing
 
-                Dim tstring As String = Nothing
                 Call tBodyWords.select()
                 If Not (tBodyWords.text Is Nothing) Then
                     ' The handler sets NewWord to replace the word, or CancelFurtherSpelling to
@@ -42,8 +41,6 @@ Class HtmlSpellChecker
                     End If
                     ' Exit Do still reaches the Completed event below.
                     If hj.CancelFurtherSpelling = True Then Exit Do
-
-                    tstring = Nothing
                 End If
                 'Increment to move to next word
                 Call Application.DoEvents()
