@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 using Solbevex;
 
 namespace Winforms_Example_9___Table_Properties_Dialog
@@ -20,84 +19,84 @@ namespace Winforms_Example_9___Table_Properties_Dialog
             InitializeComponent();
         }
 
-        internal virtual HTMLEditControl HtmlEditControl1 { get; set; }
+        private HTMLEditControl HtmlEditControl1;
 
 
         private void Form1_Load(object sender, EventArgs e)
         {
             //add a toolstrip menu.button
-            var OButton2 = HtmlEditControl1.ToolStripItems.Add("Table Properties");
-            OButton2.Padding = new Padding(3);
-            OButton2.Click += btnTableProperties_Click;
+            var tablePropertiesButton = HtmlEditControl1.ToolStripItems.Add("Table Properties");
+            tablePropertiesButton.Padding = new Padding(3);
+            tablePropertiesButton.Click += btnTableProperties_Click;
         }
 
 
         private void btnTableProperties_Click(object sender, EventArgs e)
         {
-            var O = FindTableELement(HtmlEditControl1.CurrentWindowsFormsElement);
-            var O2 = new frmTableProperties(HtmlEditControl1.LanguageFile);
+            var table = FindTableElement(HtmlEditControl1.CurrentWindowsFormsElement);
+            var tableDialog = new frmTableProperties(HtmlEditControl1.LanguageFile);
             // A null table puts the dialog in adding mode; the row/column prefill and the final
             // bgColor update are both skipped then.
-            if (O != null) O2.TableObject = O.DomElement;
-            if (O2.TableObject != null)
+            if (table != null) tableDialog.TableObject = table.DomElement;
+            if (tableDialog.TableObject != null)
             {
                 try
                 {
-                    O2.nupTableRows.Text = Conversions.ToString(O.GetElementsByTagName("TR").Count);
+                    tableDialog.nupTableRows.Text = table.GetElementsByTagName("TR").Count.ToString();
                     // Column count is taken from the first row only, so a table with no rows
                     // throws here and is reported by the message box instead.
-                    O2.nupTableCols.Text = Conversions.ToString(O.GetElementsByTagName("TR")[0].GetElementsByTagName("TD").Count);
+                    tableDialog.nupTableCols.Text = table.GetElementsByTagName("TR")[0].GetElementsByTagName("TD").Count.ToString();
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
                     Interaction.MsgBox("Table element has no rows or first row has on coloumns.", MsgBoxStyle.OkOnly);
                 }
 
                 //fill in the values
-                var myDic = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-                foreach (var myStyles in (O.Style ?? "").Split(';'))
+                var styles = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+                foreach (var declaration in (table.Style ?? "").Split(';'))
                 {
                     try
                     {
                         // Entries without a colon, such as the empty one after a trailing
                         // semicolon, throw and are skipped; a repeated property name also throws,
                         // so the first value wins.
-                        myDic.Add(myStyles.Split(':')[0].Trim(), myStyles.Split(':')[1].Trim());
+                        styles.Add(declaration.Split(':')[0].Trim(), declaration.Split(':')[1].Trim());
                     }
-                    catch (Exception ex)
+                    catch (Exception)
                     {
                     }
                 }
                 // A background colour set by the style fills an empty colour box, so OK keeps it.
-                if (O2.txtTableBackgroundColor.Text == "" && myDic.ContainsKey("background-color"))
-                    O2.txtTableBackgroundColor.Text = myDic["background-color"];
+                if (tableDialog.txtTableBackgroundColor.Text == "" && styles.ContainsKey("background-color"))
+                    tableDialog.txtTableBackgroundColor.Text = styles["background-color"];
             }
 
-            O2.ShowDialog(this);
+            tableDialog.ShowDialog(this);
 
 
             //we need to edit the element
-            if (O2.UserCancelled == false && O != null)
+            if (tableDialog.UserCancelled == false && table != null)
             {
                 // An empty colour box clears the attribute instead of writing an empty value.
-                if (Operators.CompareString(O2.txtTableBackgroundColor.Text, "", false) != 0)
-                    O.SetAttribute("bgColor", O2.txtTableBackgroundColor.Text);
+                if (tableDialog.txtTableBackgroundColor.Text != "")
+                    table.SetAttribute("bgColor", tableDialog.txtTableBackgroundColor.Text);
                 else
-                    O.SetAttribute("bgColor", null);
+                    table.SetAttribute("bgColor", null);
             }
             // With no table under the cursor, the new table goes in at the cursor.
-            else if (O2.UserCancelled == false)
-                HtmlEditControl1.InsertAtCursor(O2.TableHTML, HTMLEditControl.ed_InsertType.ed_InsertReplaceSelection);
+            else if (tableDialog.UserCancelled == false)
+                HtmlEditControl1.InsertAtCursor(tableDialog.TableHTML, HTMLEditControl.ed_InsertType.ed_InsertReplaceSelection);
 
-            O2.Close();
+            tableDialog.Close();
         }
 
 
-        private HtmlElement FindTableELement(HtmlElement element)
+        private HtmlElement FindTableElement(HtmlElement element)
         {
             // Walks up from the cursor element through parents; stops with null at the document
             // root or when nothing is under the cursor, so a click outside any table yields null.
-            return element is null ? (HtmlElement)null : element.TagName.ToLowerInvariant() == "html" ? null : element.TagName.ToLower() == "table" ? (HtmlElement)element : FindTableELement(element.Parent);
+            return element is null ? null : element.TagName.ToLowerInvariant() == "html" ? null : element.TagName.ToLower() == "table" ? element : FindTableElement(element.Parent);
         }
 
         protected override void Dispose(bool disposing)
