@@ -196,8 +196,8 @@ Partial Public Class HTMLEditControl
         InitializeBrowser()
 
         _toolbarMenu = New HtmlEntityMap.HtmlEntityDecoder()
-        tsbOrderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.ListDropDown)
-        tsbUnorderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyle2.BulletDropDown)
+        tsbOrderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyleKind.ListDropDown)
+        tsbUnorderedList.DropDown = New ListStyle.Menus.ListStyleDropDown(ListStyles.ListStyleKind.BulletDropDown)
         ' The font box offers the installed font families until a host sets FontsList.
         FontsList = FontFamily.Families.Select(Function(family) family.Name).ToArray()
 

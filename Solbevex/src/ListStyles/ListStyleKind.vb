@@ -2,7 +2,7 @@ Namespace ListStyles
     ''' <summary>
     ''' Which icon strip a ListStyleDropDown shows: the numbering styles or the bullet styles.
     ''' </summary>
-    Friend Enum ListStyle2
+    Friend Enum ListStyleKind
         ListDropDown
         BulletDropDown
     End Enum

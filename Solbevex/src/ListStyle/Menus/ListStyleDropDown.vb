@@ -12,13 +12,13 @@ Namespace ListStyle.Menus
 		Private WithEvents _ToolStrip As ToolStrip
 		Friend _selectedTooltip As String
 
-		Public Sub New(style As ListStyles.ListStyle2)
+		Public Sub New(style As ListStyles.ListStyleKind)
 			MyBase.New()
 			Me.BackColor = SystemColors.Control
 			Me._ToolStrip = New ToolStrip() With {.GripStyle = ToolStripGripStyle.Hidden, .BackColor = SystemColors.Control, .ShowItemToolTips = True, .LayoutStyle = ToolStripLayoutStyle.Table, .ImageScalingSize = New Size(26, 26), .Margin = New Padding(8, 3, 8, 3), .Padding = New Padding(0)}
 			' With three columns, the six numbering icons fill two rows and the bullets fill one.
 			DirectCast(Me._ToolStrip.LayoutSettings, System.Windows.Forms.TableLayoutSettings).ColumnCount = 3
-			If style = ListStyles.ListStyle2.ListDropDown Then
+			If style = ListStyles.ListStyleKind.ListDropDown Then
 				Me._ToolStrip.Items.Add(My.Resources.Resources.lower_alpha).ToolTipText = StringResources.StringLookup.GetString(6846)
 				Me._ToolStrip.Items.Add(My.Resources.Resources.lower_roman).ToolTipText = StringResources.StringLookup.GetString(6872)
 				Me._ToolStrip.Items.Add(My.Resources.Resources.lower_greek).ToolTipText = StringResources.StringLookup.GetString(6898)
