@@ -12,7 +12,7 @@ Friend Class ImageSnapHandler
     Private Sub IHTMLEditHost_SnapRect(ByVal e As IHTMLElement, ByRef p As RECT, ByVal eHandle As SnapEdge) Implements IHTMLEditHost.SnapRect
         Dim img As ComInterfaces.IHTMLImgElement = TryCast(e, ComInterfaces.IHTMLImgElement)
         If img IsNot Nothing Then
-            Dim key As String = String.Format(StringResources.StringLookup.XjLScbqW3S(13686), e.id, img.src)
+            Dim key As String = String.Format(StringResources.StringLookup.GetString(13686), e.id, img.src)
             ' Only the first size seen is stored, so later shrinking never lowers the cap.
             If Not m_OriginalSizes.ContainsKey(key) Then
                 m_OriginalSizes.Add(key, New Size(img.width, img.height))

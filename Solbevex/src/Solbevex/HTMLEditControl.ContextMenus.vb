@@ -603,7 +603,7 @@ Partial Public Class HTMLEditControl
     ''' The host hears of every key released in code view, as in design view.
     ''' </summary>
     Private Sub OnCodeViewKeyUp(sender As Object, e As KeyEventArgs) Handles RichTextBox1.KeyUp
-        RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringResources.StringLookup.XjLScbqW3S(29550)))
+        RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringResources.StringLookup.GetString(29550)))
     End Sub
 
 End Class

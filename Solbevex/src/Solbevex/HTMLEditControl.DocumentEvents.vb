@@ -37,7 +37,7 @@ Namespace Solbevex
             Try
                 ' Only a completion for the URL returned by this lookup is handled. If reading the
                 ' URL throws, the exception is swallowed and handling goes on.
-                If e.Url.ToString() <> StringLookup.XjLScbqW3S(27210) Then
+                If e.Url.ToString() <> StringLookup.GetString(27210) Then
                     Return
                 End If
             Catch
@@ -52,38 +52,38 @@ Namespace Solbevex
 
                 ' Each handler is detached before it is attached. Running this block a second time
                 ' then leaves one registration per event rather than two.
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29302), AddressOf HandleDocumentDoubleClick)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29326), AddressOf HandleEditorActivated)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29364), AddressOf HandleKeyPress)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29388), AddressOf HandleKeyDown)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29410), AddressOf HandleMouseDown)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29436), AddressOf UpdateCursorShape)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29462), AddressOf HandleEditorMouseUp)
-                _browser.Document.Body.DetachEventHandler(StringLookup.XjLScbqW3S(29484), AddressOf HandleMouseEvent)
-                _browser.Document.Body.DetachEventHandler(StringLookup.XjLScbqW3S(29500), AddressOf HandleKeyDown2)
-                _browser.Document.Body.DetachEventHandler(StringLookup.XjLScbqW3S(29516), AddressOf FocusEditableElement)
-                _browser.Document.Window.DetachEventHandler(StringLookup.XjLScbqW3S(29534), AddressOf OnWindowLostFocus)
-                _browser.Document.DetachEventHandler(StringLookup.XjLScbqW3S(29550), AddressOf HandleKeyUp)
-                _browser.Document.Window.DetachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf FocusEditableElement)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29302), AddressOf HandleDocumentDoubleClick)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29326), AddressOf HandleEditorActivated)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29364), AddressOf HandleKeyPress)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29388), AddressOf HandleKeyDown)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29410), AddressOf HandleMouseDown)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29436), AddressOf UpdateCursorShape)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29462), AddressOf HandleEditorMouseUp)
+                _browser.Document.Body.DetachEventHandler(StringLookup.GetString(29484), AddressOf HandleMouseEvent)
+                _browser.Document.Body.DetachEventHandler(StringLookup.GetString(29500), AddressOf HandleKeyDown2)
+                _browser.Document.Body.DetachEventHandler(StringLookup.GetString(29516), AddressOf FocusEditableElement)
+                _browser.Document.Window.DetachEventHandler(StringLookup.GetString(29534), AddressOf OnWindowLostFocus)
+                _browser.Document.DetachEventHandler(StringLookup.GetString(29550), AddressOf HandleKeyUp)
+                _browser.Document.Window.DetachEventHandler(StringLookup.GetString(29568), AddressOf FocusEditableElement)
 
                 ' The same detach-then-attach order applies to the managed LosingFocus and window
                 ' Error events.
                 RemoveHandler _browser.Document.LosingFocus, AddressOf OnFocusLeave
                 RemoveHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf OnHtmlElementError
 
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29302), AddressOf HandleDocumentDoubleClick)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29326), AddressOf HandleEditorActivated)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29364), AddressOf HandleKeyPress)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29388), AddressOf HandleKeyDown)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29410), AddressOf HandleMouseDown)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29436), AddressOf UpdateCursorShape)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29462), AddressOf HandleEditorMouseUp)
-                _browser.Document.Body.AttachEventHandler(StringLookup.XjLScbqW3S(29484), AddressOf HandleMouseEvent)
-                _browser.Document.Body.AttachEventHandler(StringLookup.XjLScbqW3S(29500), AddressOf HandleKeyDown2)
-                _browser.Document.Body.AttachEventHandler(StringLookup.XjLScbqW3S(29516), AddressOf FocusEditableElement)
-                _browser.Document.Window.AttachEventHandler(StringLookup.XjLScbqW3S(29534), AddressOf OnWindowLostFocus)
-                _browser.Document.AttachEventHandler(StringLookup.XjLScbqW3S(29550), AddressOf HandleKeyUp)
-                _browser.Document.Window.AttachEventHandler(StringLookup.XjLScbqW3S(29568), AddressOf FocusEditableElement)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29302), AddressOf HandleDocumentDoubleClick)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29326), AddressOf HandleEditorActivated)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29364), AddressOf HandleKeyPress)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29388), AddressOf HandleKeyDown)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29410), AddressOf HandleMouseDown)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29436), AddressOf UpdateCursorShape)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29462), AddressOf HandleEditorMouseUp)
+                _browser.Document.Body.AttachEventHandler(StringLookup.GetString(29484), AddressOf HandleMouseEvent)
+                _browser.Document.Body.AttachEventHandler(StringLookup.GetString(29500), AddressOf HandleKeyDown2)
+                _browser.Document.Body.AttachEventHandler(StringLookup.GetString(29516), AddressOf FocusEditableElement)
+                _browser.Document.Window.AttachEventHandler(StringLookup.GetString(29534), AddressOf OnWindowLostFocus)
+                _browser.Document.AttachEventHandler(StringLookup.GetString(29550), AddressOf HandleKeyUp)
+                _browser.Document.Window.AttachEventHandler(StringLookup.GetString(29568), AddressOf FocusEditableElement)
 
                 AddHandler _browser.Document.LosingFocus, AddressOf OnFocusLeave
                 AddHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf OnHtmlElementError
@@ -100,8 +100,8 @@ Namespace Solbevex
                 _navigatedOnce = True
 
                 ' Formatting commands run before the initial HTML is assigned.
-                _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(20366), False, _defaultFormat)
-                _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(29588), False, True)
+                _browser.Document.ExecCommand(StringLookup.GetString(20366), False, _defaultFormat)
+                _browser.Document.ExecCommand(StringLookup.GetString(29588), False, True)
 
                 ApplyToolbarVisibility()
 
@@ -185,7 +185,7 @@ Namespace Solbevex
             Try
                 ' The tag-name check is case-insensitive. When _currentElement is Nothing, the
                 ' body is focused and the caret is shown.
-                If Not _currentElement Is Nothing AndAlso _currentElement.TagName.ToLower() = StringLookup.XjLScbqW3S(20266) Then
+                If Not _currentElement Is Nothing AndAlso _currentElement.TagName.ToLower() = StringLookup.GetString(20266) Then
                     _currentElement.Focus()
                 Else
                     If Not _currentElement Is Nothing Then
@@ -212,7 +212,7 @@ Namespace Solbevex
                 displayServices.GetCaret(caret)
                 caret.Show(-1)
             Catch ex As Exception
-                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.XjLScbqW3S(29616), ex.Message))
+                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.GetString(29616), ex.Message))
             Finally
                 ' Each COM reference is released in its own Try, so a failing release does not
                 ' skip the other one.
@@ -243,7 +243,7 @@ Namespace Solbevex
                 displayServices.GetCaret(caret)
                 caret.Hide()
             Catch ex As Exception
-                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.XjLScbqW3S(29616), ex.Message))
+                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.GetString(29616), ex.Message))
             Finally
                 If displayServices IsNot Nothing Then
                     Try
@@ -269,24 +269,24 @@ Namespace Solbevex
             ' action is always suppressed.
             If Not _isAutoRefresh Then
                 ' switch off built-in handling
-                CallByName(windowEvent, StringLookup.XjLScbqW3S(29652), CallType.Let, False)
+                CallByName(windowEvent, StringLookup.GetString(29652), CallType.Let, False)
             Else
                 'Fire not-cancellable event
-                RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.XjLScbqW3S(29500)))
+                RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.GetString(29500)))
 
                 'Fire cancellable event
                 Dim args As CancellableUserInteractionEventsArgs
                 ' cancel is never assigned, so args start uncancelled and only a handler can set
                 ' Cancel.
-                args = New CancellableUserInteractionEventsArgs(StringLookup.XjLScbqW3S(29500), cancel, Nothing)
+                args = New CancellableUserInteractionEventsArgs(StringLookup.GetString(29500), cancel, Nothing)
                 RaiseEvent CancellableUserInteraction(Me, args)
 
                 ' In read-only mode the default action is suppressed whatever handlers chose, but
                 ' the function still returns True.
                 If _isReadOnly Then
-                    CallByName(windowEvent, StringLookup.XjLScbqW3S(29652), CallType.Let, False)
+                    CallByName(windowEvent, StringLookup.GetString(29652), CallType.Let, False)
                 ElseIf args.Cancel Then
-                    CallByName(windowEvent, StringLookup.XjLScbqW3S(29652), CallType.Let, False)
+                    CallByName(windowEvent, StringLookup.GetString(29652), CallType.Let, False)
                     ' Released here because the early return skips the shared release at the end.
                     If Not windowEvent Is Nothing Then
                         Try
@@ -316,19 +316,19 @@ Namespace Solbevex
             windowEvent = _browser.GetWindowEvent()
 
             'Fire not-cancellable event
-            RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.XjLScbqW3S(29484)))
+            RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.GetString(29484)))
 
             'Fire cancellable event
             Dim args As CancellableUserInteractionEventsArgs
-            args = New CancellableUserInteractionEventsArgs(StringLookup.XjLScbqW3S(29484), cancel, Nothing)
+            args = New CancellableUserInteractionEventsArgs(StringLookup.GetString(29484), cancel, Nothing)
             RaiseEvent CancellableUserInteraction(Me, args)
 
             ' Same rule as in HandleKeyDown2. Only an editable, uncancelled event marks the
             ' document dirty.
             If _isReadOnly Then
-                CallByName(windowEvent, StringLookup.XjLScbqW3S(29652), CallType.Let, False)
+                CallByName(windowEvent, StringLookup.GetString(29652), CallType.Let, False)
             ElseIf args.Cancel Then
-                CallByName(windowEvent, StringLookup.XjLScbqW3S(29652), CallType.Let, False)
+                CallByName(windowEvent, StringLookup.GetString(29652), CallType.Let, False)
                 If Not windowEvent Is Nothing Then
                     Try
                         Marshal.ReleaseComObject(windowEvent)
@@ -372,7 +372,7 @@ Namespace Solbevex
             MyBase.OnKeyUp(keyArgs)
 
             'Fire an event to let the world know a change has occurred
-            RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.XjLScbqW3S(29550)))
+            RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(StringLookup.GetString(29550)))
 
             RefreshCurrentElement()
 
@@ -382,10 +382,10 @@ Namespace Solbevex
         Private Sub HandleBackspace()
             Try
                 ' The whole-element removal is used only for a text selection. The selected text
-                ' must equal the element's inner text, and the parent's tag must pass pFXgdnD4Ws.
-                If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(20054), CallType.Get) = "Text" Then
+                ' must equal the element's inner text, and the parent's tag must pass IsKnownTagName.
+                If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(20054), CallType.Get) = "Text" Then
                     Dim selectedText As String
-                    selectedText = CStr(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(12894), CallType.Get), StringLookup.XjLScbqW3S(12964), CallType.Get))
+                    selectedText = CStr(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(12894), CallType.Get), StringLookup.GetString(12964), CallType.Get))
 
                     Dim element As HtmlElement
                     ' If no element lies under the cursor, or it has no parent, the exception goes
@@ -406,10 +406,10 @@ Namespace Solbevex
                         EndUndoUnit()
 
                     Else
-                        _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(29678), False, True)
+                        _browser.Document.ExecCommand(StringLookup.GetString(29678), False, True)
                     End If
                 Else
-                    _browser.Document.ExecCommand(StringLookup.XjLScbqW3S(29678), False, True)
+                    _browser.Document.ExecCommand(StringLookup.GetString(29678), False, True)
                 End If
 
                 ' Reached only when deletion did not throw.
@@ -417,7 +417,7 @@ Namespace Solbevex
                 RefreshCurrentElement()
 
             Catch ex As Exception
-                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.XjLScbqW3S(29694), ex.Message))
+                RaiseEvent OperationError(Me, New OperationErrorEventArgs(StringLookup.GetString(29694), ex.Message))
             End Try
 
         End Sub
@@ -448,7 +448,7 @@ Namespace Solbevex
             On Error Resume Next
             ' The search runs only when the runtime version is greater than the lookup value.
             ' Otherwise the last stored handle is returned.
-            If System.Environment.Version.CompareTo(New System.Version(StringLookup.XjLScbqW3S(21514))) > 0 Then
+            If System.Environment.Version.CompareTo(New System.Version(StringLookup.GetString(21514))) > 0 Then
                 NativeMethods.EnumChildWindows(CType(handle, IntPtr), New NativeMethods.EnumChildCallback(AddressOf FindBrowserChildWindow), 1)
             End If
             ' _foundHandle is never reset. A handle from an earlier search is returned when the
@@ -465,7 +465,7 @@ Namespace Solbevex
             ' The count is one less than the buffer's capacity.
             NativeMethods.GetClassName(hWnd, className, 255)
             'if strings aren't the same then exit
-            If className.ToString() <> StringLookup.XjLScbqW3S(29726) Then
+            If className.ToString() <> StringLookup.GetString(29726) Then
                 Return 1
             Else
                 ' Only a matching class name writes _foundHandle.

@@ -49,10 +49,10 @@ Partial Public Class HTMLEditControl
                     Try
                         ' A relative href parses here. When parsing fails, the base address is
                         ' prefixed, and if that also fails, the base address alone is used.
-                        url = New Uri(CStr(CallByName(link.DomElement, StringLookup.XjLScbqW3S(20238), CallType.Get, "href")), UriKind.RelativeOrAbsolute)
+                        url = New Uri(CStr(CallByName(link.DomElement, StringLookup.GetString(20238), CallType.Get, "href")), UriKind.RelativeOrAbsolute)
                     Catch ex1 As UriFormatException
                         Try
-                            url = New Uri(_baseUrl & CallByName(link.DomElement, StringLookup.XjLScbqW3S(20238), CallType.Get, "href"))
+                            url = New Uri(_baseUrl & CallByName(link.DomElement, StringLookup.GetString(20238), CallType.Get, "href"))
                         Catch
                             url = New Uri(_baseUrl)
                         End Try
@@ -65,7 +65,7 @@ Partial Public Class HTMLEditControl
                         ' host and path are right.
                         If Not url.IsAbsoluteUri Then
                             Dim b = New Uri(_baseUrl)
-                            url = New Uri(b, CallByName(link.DomElement, StringLookup.XjLScbqW3S(20238), CallType.Get, "href").ToString)
+                            url = New Uri(b, CallByName(link.DomElement, StringLookup.GetString(20238), CallType.Get, "href").ToString)
                             ' At least get the host name and path right
                         End If
                     End If
@@ -76,7 +76,7 @@ Partial Public Class HTMLEditControl
                     Catch ex As UriFormatException
                         ' If the href cannot be parsed as an address, a fixed prefix is added and
                         ' it is parsed again. A second failure goes to the outer handler.
-                        url = New Uri(StringLookup.XjLScbqW3S(27184) & link.GetAttribute("href"))
+                        url = New Uri(StringLookup.GetString(27184) & link.GetAttribute("href"))
                     End Try
                 End If
 
@@ -157,7 +157,7 @@ Setup:
                     End With
                 End If
             Catch ex As Exception
-                RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.XjLScbqW3S(27332) & ex.Message))
+                RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.GetString(27332) & ex.Message))
                 Exit Sub
             End Try
 
@@ -285,12 +285,12 @@ Setup:
                         ' When this comparison yields "None", the typed address becomes the link
                         ' text. For "Control" the HTML of the selected element is used, and
                         ' otherwise the HTML of the text range.
-                        If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(27396), CallType.Get) = "None" Then
+                        If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(27396), CallType.Get) = "None" Then
                             selectedHtml = dlg.TextBox1.Text
-                        ElseIf CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(27396), CallType.Get) = "Control" Then
-                            selectedHtml = CStr(CallByName(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(12894), CallType.Get), StringLookup.XjLScbqW3S(27408), CallType.Get), StringLookup.XjLScbqW3S(27450), CallType.Get))
+                        ElseIf CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(27396), CallType.Get) = "Control" Then
+                            selectedHtml = CStr(CallByName(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(12894), CallType.Get), StringLookup.GetString(27408), CallType.Get), StringLookup.GetString(27450), CallType.Get))
                         Else
-                            selectedHtml = CStr(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(12894), CallType.Get), StringLookup.XjLScbqW3S(27472), CallType.Get))
+                            selectedHtml = CStr(CallByName(CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(12894), CallType.Get), StringLookup.GetString(27472), CallType.Get))
                         End If
                     Catch
                         ' If the selection cannot be read, the new link has no content.
@@ -302,25 +302,25 @@ Setup:
                         ' The value set here is the same lookup value passed to GetElementById
                         ' below. This lets the element be found again after its contents are
                         ' replaced. The attribute is removed once href is set.
-                        newLink.SetAttribute(StringLookup.XjLScbqW3S(27492), StringLookup.XjLScbqW3S(27500))
+                        newLink.SetAttribute(StringLookup.GetString(27492), StringLookup.GetString(27500))
                         If dlg.cboTarget.SelectedItem IsNot Nothing AndAlso dlg.cboTarget.SelectedItem.ToString.Trim <> "" Then
                             newLink.SetAttribute("target", dlg.cboTarget.SelectedItem)
                         Else
-                            CallByName(newLink.DomElement, StringLookup.XjLScbqW3S(25304), CallType.Method, "target")
+                            CallByName(newLink.DomElement, StringLookup.GetString(25304), CallType.Method, "target")
                         End If
                         newLink.InnerHtml = selectedHtml
-                        newLink = _browser.Document.GetElementById(StringLookup.XjLScbqW3S(27500))
+                        newLink = _browser.Document.GetElementById(StringLookup.GetString(27500))
                         Try
                             newLink.SetAttribute("href", url.ToString)
                         Catch ex As UriFormatException
-                            RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.XjLScbqW3S(27522) & ex.Message))
+                            RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.GetString(27522) & ex.Message))
                             ' If the address is rejected, the anchor is replaced by the
                             ' selection's HTML, which unwraps it.
                             newLink.OuterHtml = selectedHtml
                             EndUndoUnit()
                             Exit Sub
                         End Try
-                        newLink.DomElement.removeAttribute(StringLookup.XjLScbqW3S(27492))
+                        newLink.DomElement.removeAttribute(StringLookup.GetString(27492))
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
                         EndUndoUnit()
@@ -329,14 +329,14 @@ Setup:
                 Else
                     ' Take the current selection as the anchor link's contents
                     Try
-                        If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(27396), CallType.Get) = "None" Then
+                        If CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(27396), CallType.Get) = "None" Then
                             selectedHtml = dlg.TextBox1.Text
-                        ElseIf CallByName(CallByName(_browser.Document.DomDocument, StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(27396), CallType.Get) = "Control" Then
+                        ElseIf CallByName(CallByName(_browser.Document.DomDocument, StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(27396), CallType.Get) = "Control" Then
                             ' The selection is cast to a control range or a text range to match
                             ' the comparison above.
-                            selectedHtml = CType(CallByName(CallByName(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(12894), CallType.Get), mshtml.IHTMLControlRange).commonParentElement().outerHTML
+                            selectedHtml = CType(CallByName(CallByName(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(12894), CallType.Get), mshtml.IHTMLControlRange).commonParentElement().outerHTML
                         Else
-                            selectedHtml = CStr(CallByName(CType(CallByName(CallByName(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), StringLookup.XjLScbqW3S(12872), CallType.Get), StringLookup.XjLScbqW3S(12894), CallType.Get), mshtml.IHTMLTxtRange), StringLookup.XjLScbqW3S(20066), CallType.Get))
+                            selectedHtml = CStr(CallByName(CType(CallByName(CallByName(CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), StringLookup.GetString(12872), CallType.Get), StringLookup.GetString(12894), CallType.Get), mshtml.IHTMLTxtRange), StringLookup.GetString(20066), CallType.Get))
                         End If
                     Catch
                         selectedHtml = Nothing
@@ -344,22 +344,22 @@ Setup:
 
                     Dim newLink As HtmlElement = InsertHTMLElement("a")
                     Try
-                        newLink.SetAttribute(StringLookup.XjLScbqW3S(27492), StringLookup.XjLScbqW3S(27500))
+                        newLink.SetAttribute(StringLookup.GetString(27492), StringLookup.GetString(27500))
                         ' Setting InnerHtml happens before the element is fetched again by the
                         ' marker value, matching the hyperlink branch.
                         newLink.InnerHtml = selectedHtml
-                        newLink = _browser.Document.GetElementById(StringLookup.XjLScbqW3S(27500))
+                        newLink = _browser.Document.GetElementById(StringLookup.GetString(27500))
                         Try
                             newLink.SetAttribute("href", "#" & dlg.cboAnchorList.Text)
                         Catch ex As UriFormatException
-                            RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.XjLScbqW3S(27522) & ex.Message))
+                            RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", StringLookup.GetString(27522) & ex.Message))
                             ' If the anchor link is rejected, it is unwrapped back to the
                             ' selection's HTML.
                             newLink.OuterHtml = selectedHtml
                             EndUndoUnit()
                             Exit Sub
                         End Try
-                        newLink.DomElement.removeAttribute(StringLookup.XjLScbqW3S(27492))
+                        newLink.DomElement.removeAttribute(StringLookup.GetString(27492))
                     Catch ex As Exception
                         RaiseEvent OperationError(Me, New OperationErrorEventArgs("Insert Link", "Could not set URL correctly, it may have been cancelled." & vbCrLf & ex.Message))
                         EndUndoUnit()

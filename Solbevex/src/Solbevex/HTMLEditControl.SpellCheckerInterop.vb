@@ -41,7 +41,7 @@ Partial Public Class HTMLEditControl
                             _spellerFactory = CType(_comSpeller, SpellerInterop.ISpellCheckerFactory)
                         End If
                     Catch ex As Exception
-                        _errorCallback?.Invoke(StringResources.StringLookup.XjLScbqW3S(35188), ex.Message)
+                        _errorCallback?.Invoke(StringResources.StringLookup.GetString(35188), ex.Message)
                         Return
                     End Try
 
@@ -58,14 +58,14 @@ Partial Public Class HTMLEditControl
                             ' This tag is the same resource string that GetAvailableLanguages puts
                             ' first in its list. Choosing it means the UI culture's name is used
                             ' instead.
-                            If LanguageTag = StringResources.StringLookup.XjLScbqW3S(20130) Then
+                            If LanguageTag = StringResources.StringLookup.GetString(20130) Then
                                 _activeChecker = GetChecker(CultureHelpers.CultureHelper.GetUICultureName())
                             Else
                                 _activeChecker = GetChecker(LanguageTag)
                             End If
                         End If
                     Catch ex As Exception
-                        _errorCallback?.Invoke(StringResources.StringLookup.XjLScbqW3S(35252), ex.Message)
+                        _errorCallback?.Invoke(StringResources.StringLookup.GetString(35252), ex.Message)
                         Return
                     End Try
 
@@ -131,7 +131,7 @@ Partial Public Class HTMLEditControl
                                     If fetched <> 1 Then
                                         Exit Do
                                     End If
-                                    suggestionList.Append(suggestion & StringResources.StringLookup.XjLScbqW3S(10272))
+                                    suggestionList.Append(suggestion & StringResources.StringLookup.GetString(10272))
                                     count += 1
                                 Loop
 
@@ -141,7 +141,7 @@ Partial Public Class HTMLEditControl
                                 ' separator is removed, so the text is just that word.
                                 If count = 1 Then
                                     action = HighlightContext.EditAction.Replace
-                                    replacement = replacement.Replace(StringResources.StringLookup.XjLScbqW3S(10272), Nothing)
+                                    replacement = replacement.Replace(StringResources.StringLookup.GetString(10272), Nothing)
                                 End If
                         End Select
                     Loop
@@ -149,7 +149,7 @@ Partial Public Class HTMLEditControl
                 Catch ex As Exception
                     ' A failure part-way through reports the error and returns. Action and
                     ' replacement may already be set from earlier errors.
-                    _errorCallback?.Invoke(StringResources.StringLookup.XjLScbqW3S(35490), ex.Message)
+                    _errorCallback?.Invoke(StringResources.StringLookup.GetString(35490), ex.Message)
                     Return
                 Finally
                     ' Errors during release are ignored so that nothing thrown here escapes from
@@ -186,7 +186,7 @@ Partial Public Class HTMLEditControl
                     _spellerFactory = CType(_comSpeller, SpellerInterop.ISpellCheckerFactory)
                 End If
             Catch ex As Exception
-                _errorCallback?.Invoke(StringResources.StringLookup.XjLScbqW3S(35188), ex.Message)
+                _errorCallback?.Invoke(StringResources.StringLookup.GetString(35188), ex.Message)
                 ' A failed creation also disables CheckText until _isReady is set again.
                 _isReady = False
                 Return Nothing
@@ -194,7 +194,7 @@ Partial Public Class HTMLEditControl
 
             Try
                 enumerator = _spellerFactory.Languages
-                languages(0) = StringResources.StringLookup.XjLScbqW3S(20130)
+                languages(0) = StringResources.StringLookup.GetString(20130)
 
                 Do
                     Dim fetched As UInteger = 0
