@@ -66,20 +66,19 @@ Friend NotInheritable Class KeyValueStore
         If properties IsNot Nothing Then
             ' RemoveEmptyEntries skips ";;" runs. " A : 1 ;; b:2" yields a→"1" and b→"2".
             Dim strArray As String() = properties.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-            Dim strArray2 As String() = strArray
             Dim i As Integer
-            For i = 0 To strArray2.Length - 1
-                Dim s As String = strArray2(i)
+            For i = 0 To strArray.Length - 1
+                Dim s As String = strArray(i)
                 Dim trimmed As String = s.Trim
                 If Not String.IsNullOrEmpty(trimmed) Then
-                    Dim strArray3 As String() = trimmed.Split(New Char() {":"c}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim parts As String() = trimmed.Split(New Char() {":"c}, StringSplitOptions.RemoveEmptyEntries)
                     ' Only segments that split into exactly two parts are kept.
-                    If strArray3.Length = 2 Then
-                        Dim text3 As String = strArray3(0).Trim.ToLowerInvariant
-                        Dim text4 As String = strArray3(1).Trim
-                        If (Not String.IsNullOrEmpty(text3) AndAlso Not String.IsNullOrEmpty(text4)) Then
+                    If parts.Length = 2 Then
+                        Dim name As String = parts(0).Trim.ToLowerInvariant
+                        Dim value As String = parts(1).Trim
+                        If (Not String.IsNullOrEmpty(name) AndAlso Not String.IsNullOrEmpty(value)) Then
                             ' With duplicate keys, the last occurrence wins.
-                            _addProperty(result, text3, text4)
+                            _addProperty(result, name, value)
                         End If
                     End If
                 End If

@@ -10,10 +10,10 @@ Namespace HtmlEntityMap
                 ' skipped, and the first line for a name wins.
                 Dim SplFile() = My.Resources.HTMLEntities.Split(Chr(13))
                 For Each S In SplFile
-                    Dim spl1 = S.Split(",")
+                    Dim fields = S.Split(",")
                     Try
-                        If spl1.Length > 1 AndAlso EntitiesDict.ContainsKey("&" & spl1(1).ToLower & ";") = False Then
-                            EntitiesDict.Add("&" & spl1(1).ToLower & ";", spl1(0).Replace(" ", ""))
+                        If fields.Length > 1 AndAlso EntitiesDict.ContainsKey("&" & fields(1).ToLower & ";") = False Then
+                            EntitiesDict.Add("&" & fields(1).ToLower & ";", fields(0).Replace(" ", ""))
                         End If
                     Catch
                     End Try
@@ -22,14 +22,14 @@ Namespace HtmlEntityMap
             End Try
         End Sub
 
-        Friend Function ResolveEntity(ByVal linska As String) As String
+        Friend Function ResolveEntity(ByVal entity As String) As String
             Try
                 ' The lookup ignores case, and the argument must include the "&" and ";". Unknown
                 ' entities come back unchanged.
-                If EntitiesDict.ContainsKey(linska.ToLower) Then Return EntitiesDict.Item(linska.ToLower)
-                Return linska
+                If EntitiesDict.ContainsKey(entity.ToLower) Then Return EntitiesDict.Item(entity.ToLower)
+                Return entity
             Catch
-                Return linska
+                Return entity
             End Try
         End Function
 

@@ -34,13 +34,13 @@ Class HtmlSpellChecker
                 If Not (tBodyWords.text Is Nothing) Then
                     ' The handler sets NewWord to replace the word, or CancelFurtherSpelling to
                     ' stop the walk.
-                    Dim hj As New Solbevex.SpellCheckWordEventArgs(tBodyWords, tBodyWords.text, bCancelFurtherSpelling)
-                    RaiseEvent WordFound(Me, hj)
-                    If Not (hj.NewWord Is Nothing) Then
-                        tBodyWords.text = hj.NewWord
+                    Dim wordArgs As New Solbevex.SpellCheckWordEventArgs(tBodyWords, tBodyWords.text, bCancelFurtherSpelling)
+                    RaiseEvent WordFound(Me, wordArgs)
+                    If Not (wordArgs.NewWord Is Nothing) Then
+                        tBodyWords.text = wordArgs.NewWord
                     End If
                     ' Exit Do still reaches the Completed event below.
-                    If hj.CancelFurtherSpelling = True Then Exit Do
+                    If wordArgs.CancelFurtherSpelling = True Then Exit Do
                 End If
                 'Increment to move to next word
                 Call Application.DoEvents()

@@ -16,8 +16,8 @@ Friend Class PaletteControl
     Private mItemHeight As Integer
     Private mItemWidth As Integer
     Private mItemSpacing As Integer
-    Private mSR As Integer
-    Private mSC As Integer
+    Private mSelectedRow As Integer
+    Private mSelectedCol As Integer
     Private mMoveloc As System.Drawing.Point
     Private mLabel As Label
 #End Region
@@ -69,8 +69,8 @@ Friend Class PaletteControl
         mItemHeight = 16
         mItemWidth = 16
         mItemSpacing = 2
-        mSR = 0 ' Selected Row
-        mSC = 0 ' Selected Col
+        mSelectedRow = 0 ' Selected Row
+        mSelectedCol = 0 ' Selected Col
         mMoveloc = New Point(0, 0)
         Me.AutoSize = True
         Me.DoubleBuffered = True
@@ -113,7 +113,7 @@ Friend Class PaletteControl
         Dim r3 As Rectangle
         Dim CRow As Integer
         Dim CCol As Integer
-        Dim lastRow As Integer = mSR, lastCol As Integer = mSC
+        Dim lastRow As Integer = mSelectedRow, lastCol As Integer = mSelectedCol
         ' With a full repaint the clip starts at 0,0, so r3 runs from the top-left corner to the
         ' pointer and every cell up to the pointer is drawn red.
         r3 = New Rectangle(e.ClipRectangle.X, e.ClipRectangle.Y, mMoveloc.X, mMoveloc.Y)
@@ -134,9 +134,9 @@ Friend Class PaletteControl
                         ' Columns run outer and rows inner, so the last red cell, the one nearest
                         ' the pointer, is what stays recorded. A click reports whatever the last
                         ' paint recorded.
-                        mSR = CRow + 1
-                        mSC = CCol + 1
-                        mLabel.Text = "Cell Reference: " + mSR.ToString() + " x " + mSC.ToString()
+                        mSelectedRow = CRow + 1
+                        mSelectedCol = CCol + 1
+                        mLabel.Text = "Cell Reference: " + mSelectedRow.ToString() + " x " + mSelectedCol.ToString()
 
                     Else
                         e.Graphics.DrawRectangle(Pens.Gray, r)
@@ -145,7 +145,7 @@ Friend Class PaletteControl
             Next 'CRow 
         Next 'CCol 
         ' A new cell under the pointer is announced as the highlighted value.
-        If mSR <> lastRow Or mSC <> lastCol Then RaiseEvent ValueChanged(Me, New CellSelectedEventArgs With {.Row = mSR, .Column = mSC})
+        If mSelectedRow <> lastRow Or mSelectedCol <> lastCol Then RaiseEvent ValueChanged(Me, New CellSelectedEventArgs With {.Row = mSelectedRow, .Column = mSelectedCol})
         MyBase.OnPaint(e)
     End Sub
 
@@ -178,10 +178,10 @@ Friend Class PaletteControl
     Protected Sub OnCellSelected(ByVal MousePos As Point)
         ' Raise before resetting so handlers get the current cell; afterwards a click reports 0
         ' until the pointer moves again.
-        RaiseEvent CellSelected(Me, New CellSelectedEventArgs With {.Row = mSR, .Column = mSC})
+        RaiseEvent CellSelected(Me, New CellSelectedEventArgs With {.Row = mSelectedRow, .Column = mSelectedCol})
         mMoveloc = New Point(0, 0)
-        mSR = 0
-        mSC = 0
+        mSelectedRow = 0
+        mSelectedCol = 0
     End Sub
 
     Private Sub Control_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

@@ -47,24 +47,24 @@ Class RichTextPrinter
         Dim cr As New CharRange
         cr.Start = charFrom
         cr.End = charTo
-        Dim mR As NativeRect
-        mR.Top = HundredthInchTwipsToPixels(e.MarginBounds.Top)
-        mR.Bottom = HundredthInchTwipsToPixels(e.MarginBounds.Bottom)
-        mR.Left = HundredthInchTwipsToPixels(e.MarginBounds.Left)
-        mR.Right = HundredthInchTwipsToPixels(e.MarginBounds.Right)
-        Dim pR As NativeRect
-        pR.Top = HundredthInchTwipsToPixels(e.PageBounds.Top)
-        pR.Bottom = HundredthInchTwipsToPixels(e.PageBounds.Bottom)
-        pR.Left = HundredthInchTwipsToPixels(e.PageBounds.Left)
-        pR.Right = HundredthInchTwipsToPixels(e.PageBounds.Right)
+        Dim marginRect As NativeRect
+        marginRect.Top = HundredthInchTwipsToPixels(e.MarginBounds.Top)
+        marginRect.Bottom = HundredthInchTwipsToPixels(e.MarginBounds.Bottom)
+        marginRect.Left = HundredthInchTwipsToPixels(e.MarginBounds.Left)
+        marginRect.Right = HundredthInchTwipsToPixels(e.MarginBounds.Right)
+        Dim pageRect As NativeRect
+        pageRect.Top = HundredthInchTwipsToPixels(e.PageBounds.Top)
+        pageRect.Bottom = HundredthInchTwipsToPixels(e.PageBounds.Bottom)
+        pageRect.Left = HundredthInchTwipsToPixels(e.PageBounds.Left)
+        pageRect.Right = HundredthInchTwipsToPixels(e.PageBounds.Right)
         Dim hdc As IntPtr
         hdc = e.Graphics.GetHdc
         Dim fmtRng As New FormatRangeInfo
         fmtRng.CharRange = cr
         fmtRng.Hdc = hdc
         fmtRng.HdcTarget = hdc
-        fmtRng.MarginRect = mR
-        fmtRng.PageRect = pR
+        fmtRng.MarginRect = marginRect
+        fmtRng.PageRect = pageRect
         Dim mOnly As Int32 = If(measureOnly, 0, 1)
         Dim lParam As IntPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(fmtRng))
         Marshal.StructureToPtr(fmtRng, lParam, False)

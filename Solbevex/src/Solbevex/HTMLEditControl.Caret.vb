@@ -173,7 +173,7 @@ HandleError:
     End Function
 
     <SecurityCritical(), SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode:=True)> Private Sub HandleEditorMouseUp(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim Kc As Boolean
+        Dim cancel As Boolean
         Dim KeyPressed As EditorKeys
         Dim SrcElement As HtmlElement = Nothing
         ' The window event is late bound, so its members are resolved at run time and may throw.
@@ -202,7 +202,7 @@ HandleError:
             If UserInteractionEvent IsNot Nothing Then
                 UserInteractionEvent.Invoke(Me, New UserInteractionEventsArgs(USER_PREVIEWCLICK))
             End If
-            CancelArgs = New CancellableUserInteractionEventsArgs(USER_PREVIEWCLICK, Kc, KeyPressed)
+            CancelArgs = New CancellableUserInteractionEventsArgs(USER_PREVIEWCLICK, cancel, KeyPressed)
             If CancellableUserInteractionEvent IsNot Nothing Then
                 CancellableUserInteractionEvent.Invoke(Me, CancelArgs)
             End If

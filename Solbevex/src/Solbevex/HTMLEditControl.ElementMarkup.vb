@@ -107,60 +107,60 @@ Partial Public Class HTMLEditControl : Inherits UserControl
             CObj(CType(_browser.Document.DomDocument, IHTMLDocument2)).selection.empty()
         End If
         If e.TagName.ToLower = "p" Then
-            Dim r24 As HtmlElement
+            Dim newElement As HtmlElement
             Try
                 ' Inside a paragraph, the new element is appended as its last child instead of
                 ' splitting it.
-                r24 = e.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeEnd, _browser.Document.CreateElement(tagName))
-                Return r24
+                newElement = e.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeEnd, _browser.Document.CreateElement(tagName))
+                Return newElement
             Catch ex As Exception
                 RaiseEvent OperationError(Me, New OperationErrorEventArgs("Error inserting an element into a paragraph.", ex.Message))
                 Return Nothing
             End Try
         Else
             Try
-                Dim r24 As HtmlElement
+                Dim newElement As HtmlElement
                 ' When the caret is inside e, e is split into head, new element and tail. Example:
                 ' <h1>Hello world</h1> with the caret after "Hello" becomes <h1>Hello</h1>, the
                 ' new element, then <h1> world</h1>.
                 If IsSelectionEqualToElement(e, False) = False Then
                     ' The copy keeps e's tag, class, style and alignment, so the tail looks
                     ' unchanged.
-                    Dim sp1 As HtmlElement = _browser.Document.CreateElement(e.TagName)
-                    r24 = _browser.Document.CreateElement(tagName)
+                    Dim tail As HtmlElement = _browser.Document.CreateElement(e.TagName)
+                    newElement = _browser.Document.CreateElement(tagName)
                     If e.GetAttribute("classname") <> "" Then
-                        sp1.SetAttribute("classname", e.GetAttribute("classname"))
+                        tail.SetAttribute("classname", e.GetAttribute("classname"))
                     End If
                     If e.GetAttribute("Style") <> "" Then
-                        sp1.SetAttribute("Style", e.GetAttribute("Style"))
+                        tail.SetAttribute("Style", e.GetAttribute("Style"))
                     End If
                     If e.GetAttribute("Align") <> "" Then
-                        sp1.SetAttribute("Align", e.GetAttribute("Align"))
+                        tail.SetAttribute("Align", e.GetAttribute("Align"))
                     End If
                     If e.GetAttribute("AlignMent") <> "" Then
-                        sp1.SetAttribute("AlignMent", e.GetAttribute("AlignMent"))
+                        tail.SetAttribute("AlignMent", e.GetAttribute("AlignMent"))
                     End If
                     ' The tail must be read before the next line replaces e's content, since both
                     ' reads measure the caret against e's current markup.
-                    sp1.InnerHtml = If(GetInnerMarkup(e, False), "")
+                    tail.InnerHtml = If(GetInnerMarkup(e, False), "")
                     e.InnerHtml = If(GetInnerMarkup(e, True), "")
                     ' An empty tail adds no copy; the new element goes straight after e.
-                    If sp1.InnerHtml <> "" Then
-                        e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, sp1)
-                        sp1.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeBegin, r24)
+                    If tail.InnerHtml <> "" Then
+                        e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, tail)
+                        tail.InsertAdjacentElement(HtmlElementInsertionOrientation.BeforeBegin, newElement)
                     Else
-                        e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, r24)
+                        e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, newElement)
                     End If
                 Else
-                    r24 = _browser.Document.CreateElement(tagName)
-                    e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, r24)
+                    newElement = _browser.Document.CreateElement(tagName)
+                    e.InsertAdjacentElement(HtmlElementInsertionOrientation.AfterEnd, newElement)
                     ' In Visual Basic a string compared to Nothing is also equal when it is "", so
                     ' an empty element is removed as well as the "<p> </p>" placeholder.
                     If e.InnerHtml = Nothing OrElse e.InnerHtml.ToLower = "<p> </p>" Then
                         e.Parent.DomElement.removeChild(e.DomElement)
                     End If
                 End If
-                Return r24
+                Return newElement
             Catch ex As Exception
                 RaiseEvent OperationError(Me, New OperationErrorEventArgs("Error wrapping a heading with a paragraph.", ex.Message))
                 Return Nothing

@@ -326,15 +326,15 @@ Partial Public Class HTMLEditControl
             htmlDoc = CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2)
             d = CType(_browser.Document.DomDocument, mshtml.IDisplayServices)
             d.GetCaret(c)
-            Dim pX As mshtml.CaretPosition
+            Dim caretLocation As mshtml.CaretPosition
             Dim myVisible As Integer = 0
             c.IsVisible(myVisible)
             ' If the caret is hidden or the lookup fails, the result is an empty Point at (0,0).
             If myVisible Then
                 ' -1 is passed as a nonzero BOOL, which sets the translate flag to true.
-                c.GetLocation(pX, -1)
-                p.X = pX.x
-                p.Y = pX.y
+                c.GetLocation(caretLocation, -1)
+                p.X = caretLocation.x
+                p.Y = caretLocation.y
             End If
         Catch ex As Exception
             p = Nothing

@@ -51,39 +51,39 @@ ErrHandler:
         Dim row As String
         Dim column As String
         Dim rows As List(Of List(Of String)) = New List(Of List(Of String))
-        Dim str As List(Of String) = New List(Of String)
+        Dim lines As List(Of String) = New List(Of String)
 
         Try
             ' Splits on line feed only and drops blank lines, so they produce no rows. A null
             ' argument throws here and comes back as the error markup.
-            str.AddRange(s.Split(sourceInput, StringSplitOptions.RemoveEmptyEntries))
+            lines.AddRange(s.Split(sourceInput, StringSplitOptions.RemoveEmptyEntries))
 
-            For Each row In str
+            For Each row In lines
                 rows.Add(New List(Of String)(row.Replace(ChrW(10), "").Split(vbTab)))
             Next
         Catch ex As Exception
             Return "<b>ERROR: " & ex.Message & " </b>"
         End Try
 
-        Dim s2 As String = ""
+        Dim markup As String = ""
         Try
             ' Produces only tr/td markup. The caller has to supply the surrounding table element.
             For Each cells As List(Of String) In rows
-                s2 = s2 & "<tr>"
+                markup = markup & "<tr>"
 
                 For Each column In cells
                     ' The cell is text: markup characters become entities, as for pasted text,
                     ' and characters above 127 numeric references.
-                    s2 = s2 & "<td>" & EncodeNonAscii(EncodeHtml(column)) & "</td>"
+                    markup = markup & "<td>" & EncodeNonAscii(EncodeHtml(column)) & "</td>"
                 Next
 
-                s2 = s2 & "</tr>"
+                markup = markup & "</tr>"
             Next
         Catch ex As Exception
             ' Rows finished before the failure stay in the result, followed by the error text.
-            s2 = s2 & "<b>ERROR: " & ex.Message & " </b>"
+            markup = markup & "<b>ERROR: " & ex.Message & " </b>"
         End Try
-        Return s2
+        Return markup
     End Function
 
     Private Function ContainsSupportedFile(imagesList As StringCollection) As Boolean
@@ -205,19 +205,19 @@ Erx:
         'convert unicode string to ansi string
         Dim oc As Integer
         Dim i As Integer
-        Dim s2 As StringBuilder = New StringBuilder
+        Dim encoded As StringBuilder = New StringBuilder
         For i = 1 To Len(s)
             ' AscW gives a UTF-16 code unit, so "é" becomes "&#233;". A character outside the
             ' basic plane is written as two references, one for each surrogate half.
             oc = AscW(Mid(s, i, 1))
             If oc > 127 Then
-                s2.Append("&#" & oc & ";")
+                encoded.Append("&#" & oc & ";")
             Else
-                s2.Append(Mid(s, i, 1))
+                encoded.Append(Mid(s, i, 1))
             End If
         Next
         ' Empty or null input returns an empty string.
-        Return s2.ToString
+        Return encoded.ToString
 Erx:
         Return s
     End Function

@@ -159,15 +159,15 @@ Partial Public Class HTMLEditControl
     End Sub
 
     Private Sub HandleKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RichTextBox1.KeyDown
-        Dim ek As EditorKeys
-        With ek
+        Dim pressedKeys As EditorKeys
+        With pressedKeys
             .Alt = e.Alt
             .Control = e.Control
             .Shift = e.Shift
             .Keycode = e.KeyCode
         End With
         ' Every key press is reported to the host before any handling, Ctrl+V included.
-        RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(Resources.KeyEventDescription, ek))
+        RaiseEvent UserInteraction(Me, New UserInteractionEventsArgs(Resources.KeyEventDescription, pressedKeys))
         If e.Control = True And e.KeyCode = Keys.V Then
             ' Suppressing the key stops the text box's own paste, so paste_document is the only
             ' paste that runs.
