@@ -87,8 +87,8 @@ ErrorHandler:
         selEnd.MoveToContainer(markupServices, True)
 
         'Position Start point
-        selStart.MoveAdjacentToElement(e.Body.DomElement, 0)
-        selEnd.MoveAdjacentToElement(e.DomDocument.body, 0)
+        selStart.MoveAdjacentToElement(e.Body.DomElement, Solbevex.HTMLEditControl.ELEM_ADJ.ELEM_ADJ_BeforeBegin)
+        selEnd.MoveAdjacentToElement(e.DomDocument.body, Solbevex.HTMLEditControl.ELEM_ADJ.ELEM_ADJ_BeforeBegin)
 
         'Move to start of word
         Dim i As Long
@@ -114,11 +114,11 @@ ErrorHandler:
                 End If
             Next
         Else
-            selEnd.MoveAdjacentToElement(e.DomDocument.body, 2)
+            selEnd.MoveAdjacentToElement(e.DomDocument.body, Solbevex.HTMLEditControl.ELEM_ADJ.ELEM_ADJ_BeforeEnd)
         End If
 
         'Modify the current selection in the document
-        selStart.SetGravity(1)
+        selStart.SetGravity(Solbevex.mshtml._POINTER_GRAVITY.POINTER_GRAVITY_Right)
         ' The start pointer is passed through the caret so the caret shows at the word before the
         ' range is built.
         displayPointer.MoveToMarkupPointer(selStart, Nothing)

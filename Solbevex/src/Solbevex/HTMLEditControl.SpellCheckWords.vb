@@ -189,7 +189,7 @@ EndCheckRange:
                 Dim LastLetter As String = Strings.Right(CStr(CObj(SelectionRange).text), 1)
 
                 'check the spelling of the word only if the last character is a space or return
-                If LastKeyCode = 32 Or LastKeyCode = 13 Then
+                If LastKeyCode = Keys.Space Or LastKeyCode = Keys.Return Then
 
                     ' If the last character is one of the resource characters, the range is
                     ' widened one word further back and its end is pulled in by one unit.
