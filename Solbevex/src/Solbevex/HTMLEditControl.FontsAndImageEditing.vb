@@ -102,7 +102,7 @@ Namespace Solbevex
             End Try
 
             _isDialogOpen = True
-            objFrmImage.ShowDialog(CType(Me, IWin32Window))
+            objFrmImage.ShowDialog(Me)
             _isDialogOpen = False
 
             If Not objFrmImage.UserCancelled Then
