@@ -303,7 +303,7 @@ Partial Public Class HTMLEditControl
             BeginUndoUnit()
             ' The drop-down's icons in their order (ListStyleDropDown).
             Dim styles() As String = {"lower-alpha", "lower-roman", "lower-greek", "upper-alpha", "upper-roman", "decimal"}
-            TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
+            TargetStyleSheet.Style = SetStyleProperty(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
             EndUndoUnit()
         Catch
         End Try
@@ -329,7 +329,7 @@ Partial Public Class HTMLEditControl
 			End If
 			BeginUndoUnit()
 			Dim styles() As String = {"disc", "circle", "square"}
-			TargetStyleSheet.Style = ChangeSelector(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
+			TargetStyleSheet.Style = SetStyleProperty(TargetStyleSheet.Style, "list-style-type", styles(e.ClickedItem.Owner.Items.IndexOf(e.ClickedItem)))
 			EndUndoUnit()
 		Catch
 		End Try

@@ -78,7 +78,7 @@ Namespace Solbevex
                 End If
 
                 If _convertUrls Then
-                    objFrmImage.txtSource.Text = relativateImagePath(e.GetAttribute(StringLookup.GetString(13436)))
+                    objFrmImage.txtSource.Text = MakeRelativeImagePath(e.GetAttribute(StringLookup.GetString(13436)))
                 Else
                     objFrmImage.txtSource.Text = e.GetAttribute(StringLookup.GetString(13436))
                 End If

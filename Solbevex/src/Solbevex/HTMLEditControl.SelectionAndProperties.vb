@@ -64,7 +64,7 @@ Partial Public Class HTMLEditControl
                 Dim sel As HtmlElement
                 If _currentElement.TagName.ToLower = "div" Then
                     sel = _currentElement
-                    sel.Style = ChangeSelector(sel.Style, "BACKGROUND-COLOR", newBGColor)
+                    sel.Style = SetStyleProperty(sel.Style, "BACKGROUND-COLOR", newBGColor)
                 Else
                     sel = _browser.Document.CreateElement("div")
                     sel.InnerHtml = _currentElement.InnerHtml
@@ -159,7 +159,7 @@ Partial Public Class HTMLEditControl
                             If _convertUrls Then
                                 ' With URL conversion on, the anchor's target attribute is
                                 ' rewritten before the grid shows the element.
-                                _currentElement.SetAttribute("target", GV_Edit_Apply_NoTarget(CStr(_currentElement.DomElement.getAttribute("target", 0))))
+                                _currentElement.SetAttribute("target", TargetOrNothing(CStr(_currentElement.DomElement.getAttribute("target", 0))))
                             End If
                             tmAGDI.HTMLElement = _currentElement
                             PropertyGrid1.SelectedObject = tmAGDI

@@ -455,13 +455,13 @@ Partial Public Class HTMLEditControl
     ''' <summary>
     ''' Sets one property in an inline style ("name:value;name:value").
     ''' </summary>
-    Private Function ChangeSelector(ByVal style As String, ByVal name As String, ByVal value As String) As String
+    Private Function SetStyleProperty(ByVal style As String, ByVal name As String, ByVal value As String) As String
         Dim store As New CookieStrings.KeyValueStore(style)
         store.SetKey(name, value)
         Return store.GetRawValue()
     End Function
 
-    Private Function RemoveSelector(ByVal style As String, ByVal name As String) As String
+    Private Function RemoveStyleProperty(ByVal style As String, ByVal name As String) As String
         Dim store As New CookieStrings.KeyValueStore(style)
         store.RemoveKey(name)
         Return store.GetRawValue()
@@ -474,12 +474,12 @@ Partial Public Class HTMLEditControl
     ''' <summary>
     ''' An empty target is removed rather than written as an empty attribute.
     ''' </summary>
-    Private Function GV_Edit_Apply_NoTarget(ByVal target As String) As String
+    Private Function TargetOrNothing(ByVal target As String) As String
         If NormalizeAttributeValue(target) = "" Then Return Nothing
         Return target
     End Function
 
-    Private Function relativateImagePath(ByVal path As String) As String
+    Private Function MakeRelativeImagePath(ByVal path As String) As String
         Return New HTML_BaseElement With {.BaseURL = _baseUrl}.MakeRelativeUrl(path)
     End Function
 
