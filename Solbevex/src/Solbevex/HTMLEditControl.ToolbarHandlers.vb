@@ -233,7 +233,7 @@ Partial Public Class HTMLEditControl
 
         Dim TextRange As mshtml.IHTMLTxtRange
         Dim parentElement As Object
-        Dim cur_contant As Object
+        Dim selectedHtml As Object
         Dim newElement As HtmlElement
 
         ' The resource strings are Like patterns, so *, ?, # and [ in them act as wildcards.
@@ -250,11 +250,11 @@ Partial Public Class HTMLEditControl
                         ' Wrapping in one undo unit lets creating the element and moving the
                         ' content into it be undone as a single step.
                         BeginUndoUnit()
-                        cur_contant = _browser.Document.DomDocument.selection.createRange().htmlText
+                        selectedHtml = _browser.Document.DomDocument.selection.createRange().htmlText
 
                         newElement = Me._browser.Document.CreateElement(Mid(CType(FormatSelectionCombo.SelectedItem, String), 2, Len(FormatSelectionCombo.SelectedItem) - 2))
                         InsertMarkupElement(newElement, CType(_browser.Document.DomDocument, mshtml.IHTMLDocument2), TextRange)
-                        newElement.InnerHtml = cur_contant
+                        newElement.InnerHtml = selectedHtml
                         EndUndoUnit()
                     End If
                     ' The range and its parent are only set in this branch, so they are released
