@@ -97,11 +97,11 @@ Public Class EditorTests
     <Fact>
     Public Sub TheBrowsersSiteHandsTheEngineASnapHandlerThatKeepsAnImagesProportions()
         Using browser As New Browsing.ExtendedWebBrowser()
-            Dim site = CType(browser.GetType().GetMethod("CreateWebBrowserSiteBase", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(browser, Nothing), App.Settings.NativeMethods.IInterfaceResolver)
+            Dim site = CType(browser.GetType().GetMethod("CreateWebBrowserSiteBase", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(browser, Nothing), App.Settings.NativeMethods.IServiceProvider)
             Dim editHost As Guid = GetType(Solbevex.mshtml.IHTMLEditHost).GUID
             Dim handle As IntPtr
-            Assert.NotEqual(0, site.QueryInterfaceHandle(Guid.NewGuid(), editHost, handle))
-            Assert.Equal(0, site.QueryInterfaceHandle(editHost, editHost, handle))
+            Assert.NotEqual(0, site.QueryService(Guid.NewGuid(), editHost, handle))
+            Assert.Equal(0, site.QueryService(editHost, editHost, handle))
             Dim snap = CType(Runtime.InteropServices.Marshal.GetObjectForIUnknown(handle), Solbevex.mshtml.IHTMLEditHost)
             Dim image As New FakeImage()
             Dim element = CType(image.GetTransparentProxy(), Solbevex.mshtml.IHTMLElement)

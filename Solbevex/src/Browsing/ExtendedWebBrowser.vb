@@ -104,7 +104,7 @@ Namespace Browsing
         ''' </summary>
         Protected Class EditHostSite
             Inherits WebBrowserSite
-            Implements App.Settings.NativeMethods.IInterfaceResolver
+            Implements App.Settings.NativeMethods.IServiceProvider
 
             Private ReadOnly _snapHandler As New ImageSnapping.ImageSnapHandler()
 
@@ -116,7 +116,7 @@ Namespace Browsing
             ''' The service and the interface asked for are both the edit host's; any other gives
             ''' E_NOINTERFACE.
             ''' </summary>
-            Private Function QueryService(ByRef service As Guid, ByRef riid As Guid, ByRef handle As IntPtr) As Integer Implements App.Settings.NativeMethods.IInterfaceResolver.QueryInterfaceHandle
+            Private Function QueryService(ByRef service As Guid, ByRef riid As Guid, ByRef handle As IntPtr) As Integer Implements App.Settings.NativeMethods.IServiceProvider.QueryService
                 Dim editHost As Guid = GetType(Solbevex.mshtml.IHTMLEditHost).GUID
                 If service = editHost AndAlso riid = editHost Then
                     handle = Marshal.GetComInterfaceForObject(_snapHandler, GetType(Solbevex.mshtml.IHTMLEditHost))

@@ -330,7 +330,7 @@ ErrHandler:
 
     Partial Friend Class SegmentTracker
 
-        Private _comSpeller As SpellerInterop.SpellerCoClass
+        Private _comSpeller As SpellerInterop.SpellCheckerFactory
         Private _spellerFactory As SpellerInterop.ISpellCheckerFactory
         Private _activeChecker As SpellerInterop.ISpellChecker
         Private _languageTag As String
@@ -381,7 +381,7 @@ ErrHandler:
                     ' The speller object is made once and kept; the factory is the same object
                     ' seen through the factory interface.
                     If _comSpeller Is Nothing Then
-                        _comSpeller = New SpellerInterop.SpellerCoClass
+                        _comSpeller = New SpellerInterop.SpellCheckerFactory
                         _spellerFactory = _comSpeller
                     End If
                 Catch ex As System.Exception
@@ -429,11 +429,11 @@ ErrHandler:
 
                 ' A language status of 0 counts as unsupported and is raised as an error, so this
                 ' returns Nothing.
-                If _spellerFactory.GetLanguageStatus(LanguageTag) = 0 Then
+                If _spellerFactory.IsSupported(LanguageTag) = 0 Then
                     Throw New System.Exception("Dictionary " & LanguageTag & " is not supported.")
                 End If
 
-                tester = _spellerFactory.GetSpellChecker(LanguageTag)
+                tester = _spellerFactory.CreateSpellChecker(LanguageTag)
 
             Catch ex As System.Exception
                 RaiseEvent InitializationStepError("SpellerGetChecker",
@@ -452,7 +452,7 @@ ErrHandler:
 
             Try
                 If _comSpeller Is Nothing Then
-                    _comSpeller = New SpellerInterop.SpellerCoClass
+                    _comSpeller = New SpellerInterop.SpellCheckerFactory
                     _spellerFactory = _comSpeller
                 End If
 

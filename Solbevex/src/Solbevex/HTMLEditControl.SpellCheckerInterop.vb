@@ -21,8 +21,8 @@ Partial Public Class HTMLEditControl
         <SecurityPermission(SecurityAction.LinkDemand, Flags:=SecurityPermissionFlag.UnmanagedCode)>
         Friend Sub CheckText(ByVal input As String, ByRef action As HighlightContext.EditAction, ByRef replacement As String)
             Dim spellingError As SpellerInterop.ISpellingError = Nothing
-            Dim errors As SpellerInterop.ISpellingErrorEnumerator = Nothing
-            Dim suggestions As SpellerInterop.IStringEnumerator = Nothing
+            Dim errors As SpellerInterop.IEnumSpellingError = Nothing
+            Dim suggestions As SpellerInterop.IEnumString = Nothing
 
             ' The busy flag is cleared first and set again only when an error needs a correction,
             ' so an input with no errors ends with it cleared.
@@ -37,7 +37,7 @@ Partial Public Class HTMLEditControl
                         ' The COM object is created on first use and shared with
                         ' GetAvailableLanguages, which fills the same fields.
                         If _comSpeller Is Nothing Then
-                            _comSpeller = New SpellerInterop.SpellerCoClass()
+                            _comSpeller = New SpellerInterop.SpellCheckerFactory()
                             _spellerFactory = CType(_comSpeller, SpellerInterop.ISpellCheckerFactory)
                         End If
                     Catch ex As Exception
@@ -75,7 +75,7 @@ Partial Public Class HTMLEditControl
                         Return
                     End If
 
-                    errors = _activeChecker.CheckText(input)
+                    errors = _activeChecker.Check(input)
 
                     ' Each error object is released before the next is fetched, so at most one is
                     ' held at a time. The Finally block releases whichever one is still held.
@@ -178,11 +178,11 @@ Partial Public Class HTMLEditControl
             Dim index As Integer
             Dim language As String
             Dim languages(0) As String
-            Dim enumerator As SpellerInterop.IStringEnumerator
+            Dim enumerator As SpellerInterop.IEnumString
 
             Try
                 If _comSpeller Is Nothing Then
-                    _comSpeller = New SpellerInterop.SpellerCoClass()
+                    _comSpeller = New SpellerInterop.SpellCheckerFactory()
                     _spellerFactory = CType(_comSpeller, SpellerInterop.ISpellCheckerFactory)
                 End If
             Catch ex As Exception
@@ -193,7 +193,7 @@ Partial Public Class HTMLEditControl
             End Try
 
             Try
-                enumerator = _spellerFactory.Languages
+                enumerator = _spellerFactory.SupportedLanguages
                 languages(0) = StringResources.StringLookup.GetString(20130)
 
                 Do
@@ -233,7 +233,7 @@ Partial Public Class HTMLEditControl
         <ComImport()>
         <Guid("7AB36653-1796-484B-BDFA-E74F1DB7C1DC")>
         <ClassInterface(ClassInterfaceType.None)>
-        Public Class SpellerCoClass
+        Public Class SpellCheckerFactory
         End Class
 
         ''' <summary>
@@ -254,7 +254,7 @@ Partial Public Class HTMLEditControl
         <ComImport()>
         <Guid("803E3BD4-2828-4410-8290-418D1D73C762")>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-        Public Interface ISpellingErrorEnumerator
+        Public Interface IEnumSpellingError
             ''' <summary>
             ''' The end of the enumeration comes back as Nothing, which CheckText uses to stop its
             ''' loop.
@@ -279,9 +279,9 @@ Partial Public Class HTMLEditControl
         <Guid("8E018A9D-2415-4677-BF08-794EA61F94BB")>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
         Public Interface ISpellCheckerFactory
-            ReadOnly Property Languages As IStringEnumerator
-            Function GetLanguageStatus(ByVal languageTag As String) As Integer
-            Function GetSpellChecker(ByVal languageTag As String) As <MarshalAs(UnmanagedType.Interface)> ISpellChecker
+            ReadOnly Property SupportedLanguages As IEnumString
+            Function IsSupported(ByVal languageTag As String) As Integer
+            Function CreateSpellChecker(ByVal languageTag As String) As <MarshalAs(UnmanagedType.Interface)> ISpellChecker
         End Interface
 
         <ComImport()>
@@ -289,19 +289,19 @@ Partial Public Class HTMLEditControl
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
         Public Interface ISpellChecker
             ReadOnly Property LanguageTag As String
-            Function CheckText(ByVal text As String) As <MarshalAs(UnmanagedType.Interface)> ISpellingErrorEnumerator
-            Function Suggest(ByVal word As String) As <MarshalAs(UnmanagedType.Interface)> IStringEnumerator
+            Function Check(ByVal text As String) As <MarshalAs(UnmanagedType.Interface)> IEnumSpellingError
+            Function Suggest(ByVal word As String) As <MarshalAs(UnmanagedType.Interface)> IEnumString
             Sub Add(ByVal word As String)
             Sub Ignore(ByVal word As String)
-            Sub RememberCorrection(ByVal fromWord As String, ByVal toWord As String)
+            Sub AutoCorrect(ByVal fromWord As String, ByVal toWord As String)
             Function GetOptionValue(ByVal optionId As String) As Byte
-            ReadOnly Property IgnoredWords As IStringEnumerator
+            ReadOnly Property OptionIds As IEnumString
             ReadOnly Property Id As String
-            ReadOnly Property Name As String
-            Function Subscribe(ByVal handler As ISpellCheckerEvents) As UInteger
-            Sub Unsubscribe(ByVal eventCookie As UInteger)
-            Function GetLanguageInfo(ByVal optionId As String) As <MarshalAs(UnmanagedType.Interface)> ILanguageInfo
-            Function CheckPhrase(ByVal text As String) As <MarshalAs(UnmanagedType.Interface)> ISpellingErrorEnumerator
+            ReadOnly Property LocalizedName As String
+            Function add_SpellCheckerChanged(ByVal handler As ISpellCheckerChangedEventHandler) As UInteger
+            Sub remove_SpellCheckerChanged(ByVal eventCookie As UInteger)
+            Function GetOptionDescription(ByVal optionId As String) As <MarshalAs(UnmanagedType.Interface)> IOptionDescription
+            Function ComprehensiveCheck(ByVal text As String) As <MarshalAs(UnmanagedType.Interface)> IEnumSpellingError
         End Interface
 
         ''' <summary>
@@ -310,39 +310,39 @@ Partial Public Class HTMLEditControl
         <ComImport()>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
         <Guid("00000101-0000-0000-C000-000000000046")>
-        Public Interface IStringEnumerator
+        Public Interface IEnumString
             ''' <summary>
             ''' value holds a single string, so count must be 1.
             ''' </summary>
             Sub [Next](ByVal count As UInteger, <MarshalAs(UnmanagedType.LPWStr), Out()> ByRef value As String, ByRef fetched As UInteger)
             Sub Skip(ByVal count As UInteger)
             Sub Reset()
-            Sub Clone(ByRef enumerator As IStringEnumerator)
+            Sub Clone(ByRef enumerator As IEnumString)
         End Interface
 
         <ComImport()>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
         <Guid("432E5F85-35CF-4606-A801-6F70277E1D7A")>
-        Public Interface ILanguageInfo
-            ReadOnly Property Code As String
-            ReadOnly Property DisplayName As String
-            ReadOnly Property NativeName As String
-            ReadOnly Property Aliases As IStringEnumerator
+        Public Interface IOptionDescription
+            ReadOnly Property Id As String
+            ReadOnly Property Heading As String
+            ReadOnly Property Description As String
+            ReadOnly Property Labels As IEnumString
         End Interface
 
         <ComImport()>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
         <Guid("0B83A5B0-792F-4EAB-9799-ACF52C5ED08A")>
-        Public Interface ISpellCheckerEvents
+        Public Interface ISpellCheckerChangedEventHandler
             Sub Invoke(ByVal sender As ISpellChecker)
         End Interface
 
         <ComImport()>
         <Guid("AA176B85-0E12-4844-8E1A-EEF1DA77F586")>
         <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-        Public Interface IStringPairStore
-            Sub AddPair(ByVal first As String, ByVal second As String)
-            Sub RemovePair(ByVal first As String, ByVal second As String)
+        Public Interface IUserDictionariesRegistrar
+            Sub RegisterUserDictionary(ByVal first As String, ByVal second As String)
+            Sub UnregisterUserDictionary(ByVal first As String, ByVal second As String)
         End Interface
 
     End Class

@@ -39,7 +39,7 @@ Namespace App.Imaging
 
                         ' An object without this interface raises InvalidCastException here, which
                         ' the outer Catch swallows after the clear.
-                        Dim objMetaEx As IViewDrawer = CType(objMetafileEx, IViewDrawer)
+                        Dim objMetaEx As IViewObject = CType(objMetafileEx, IViewObject)
 
                         ' Arguments are positional and must keep the order of the declared Draw
                         ' signature.
@@ -191,7 +191,7 @@ Namespace App.Imaging
 
 
         <ComImport, ComVisible(True), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("B722BCCB-4E68-101B-A2BC-00AA00404770")>
-        Friend Interface ICommandTarget
+        Friend Interface IOleCommandTarget
             ''' <summary>
             ''' Method order must match the interface vtable. PreserveSig returns the HRESULT as an
             ''' Integer instead of throwing.
@@ -200,7 +200,7 @@ Namespace App.Imaging
             Function QueryStatus(ByRef commandGroup As Guid, ByVal commandCount As Integer, <[In], Out> ByVal commands As UIntPair, <[In], Out> ByVal commandText As IntPtr) As <MarshalAs(UnmanagedType.I4)> Integer
 
             <PreserveSig>
-            Function Execute(ByRef commandGroup As Guid, ByVal commandId As Integer, ByVal commandOptions As Integer, <[In], MarshalAs(UnmanagedType.LPArray)> ByVal input As Object(), <Out, MarshalAs(UnmanagedType.LPArray)> ByVal output As Object()) As <MarshalAs(UnmanagedType.I4)> Integer
+            Function Exec(ByRef commandGroup As Guid, ByVal commandId As Integer, ByVal commandOptions As Integer, <[In], MarshalAs(UnmanagedType.LPArray)> ByVal input As Object(), <Out, MarshalAs(UnmanagedType.LPArray)> ByVal output As Object()) As <MarshalAs(UnmanagedType.I4)> Integer
         End Interface
 
 
@@ -220,7 +220,7 @@ Namespace App.Imaging
         <ComImportAttribute()>
         <GuidAttribute("0000010D-0000-0000-C000-000000000046")>
         <InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown)>
-        Public Interface IViewDrawer
+        Public Interface IViewObject
 
             ''' <summary>
             ''' Parameter order and types must match the interface method exactly; bounds is passed

@@ -171,28 +171,28 @@ Module NativeMethods
     <Guid("00000117-0000-0000-C000-000000000046")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
     <SuppressUnmanagedCodeSecurity>
-    Public Interface IMessageSink
+    Public Interface IOleInPlaceActiveObject
         ''' <summary>
         ''' The handle comes back through the out parameter. It is only meaningful when the returned
         ''' HRESULT is zero.
         ''' </summary>
         <PreserveSig>
-        Function GetWindowHandle(<Out> ByRef p0 As IntPtr) As Integer
+        Function GetWindow(<Out> ByRef p0 As IntPtr) As Integer
 
-        Sub SetMode(p0 As Integer)
+        Sub ContextSensitiveHelp(p0 As Integer)
 
         <PreserveSig>
-        Function QueryFormat(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
+        Function TranslateAccelerator(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
         ) As Integer
 
-        Sub SetEnabled(p0 As Boolean)
+        Sub OnFrameWindowActivate(p0 As Boolean)
 
-        Sub SetPriority(p0 As Integer)
+        Sub OnDocWindowActivate(p0 As Integer)
 
-        Sub RegisterSink(<[In]> p0 As ImageDrawHelper.NativeRect, _
-                        <[In]> p1 As IOwnerLock, p2 As Boolean)
+        Sub ResizeBorder(<[In]> p0 As ImageDrawHelper.NativeRect, _
+                        <[In]> p1 As IOleInPlaceUIWindow, p2 As Boolean)
 
-        Sub ReleaseSink(p0 As Integer)
+        Sub EnableModeless(p0 As Integer)
     End Interface
 
     ''' <summary>
@@ -204,62 +204,62 @@ Module NativeMethods
     <Guid("BD3F23C0-D43E-11CF-893B-00AA00BDCE1A")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
     <ComVisible(True)>
-    Public Interface IFormatEnumerator
+    Public Interface IDocHostUIHandler
         <PreserveSig>
-        Function EnumFormats(<[In]> <MarshalAs(UnmanagedType.U4)> p0 As Integer, _
+        Function ShowContextMenu(<[In]> <MarshalAs(UnmanagedType.U4)> p0 As Integer, _
                             <[In]> p1 As ImageDrawHelper.NativePoint, _
                             <[In], MarshalAs(UnmanagedType.Interface)> p2 As Object, _
                             <[In], MarshalAs(UnmanagedType.Interface)> p3 As Object) As Integer
 
 
         <PreserveSig>
-        Function GetFormatList(<[In], Out> p0 As ImageDrawHelper.DataHeader _
+        Function GetHostInfo(<[In], Out> p0 As ImageDrawHelper.DataHeader _
         ) As Integer
 
         <PreserveSig>
-        Function AdviseFormats(<[In], MarshalAs(UnmanagedType.I4)> p0 As Integer, _
-                            <[In]> p1 As IMessageSink, _
-                            <[In]> p2 As ImageDrawHelper.ICommandTarget, _
-                            <[In]> p3 As ISiteOwner, _
-                            <[In]> p4 As IOwnerLock) As Integer
+        Function ShowUI(<[In], MarshalAs(UnmanagedType.I4)> p0 As Integer, _
+                            <[In]> p1 As IOleInPlaceActiveObject, _
+                            <[In]> p2 As ImageDrawHelper.IOleCommandTarget, _
+                            <[In]> p3 As IOleInPlaceFrame, _
+                            <[In]> p4 As IOleInPlaceUIWindow) As Integer
 
         <PreserveSig>
-        Function GetFormatCount() As Integer
+        Function HideUI() As Integer
 
         <PreserveSig>
-        Function ResetFormats() As Integer
+        Function UpdateUI() As Integer
 
         <PreserveSig>
-        Function SetFormatFlag(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
+        Function EnableModeless(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
 
         <PreserveSig>
-        Function SetFormatState(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
+        Function OnDocWindowActivate(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
 
         <PreserveSig>
-        Function SetFormatActive(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
+        Function OnFrameWindowActivate(<[In], MarshalAs(UnmanagedType.Bool)> p0 As Boolean) As Integer
 
         <PreserveSig>
-        Function AddFormat(<[In]> p0 As ImageDrawHelper.NativeRect, _
-                        <[In]> p1 As IOwnerLock, p2 As Boolean) As Integer
+        Function ResizeBorder(<[In]> p0 As ImageDrawHelper.NativeRect, _
+                        <[In]> p1 As IOleInPlaceUIWindow, p2 As Boolean) As Integer
 
         <PreserveSig>
-        Function QueryFormatGuid(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
+        Function TranslateAccelerator(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
                             , <[In]> ByRef p1 As Guid, <[In], MarshalAs(UnmanagedType.I4)> p2 As Integer) As Integer
 
         <PreserveSig>
-        Function GetFormatNames(<MarshalAs(UnmanagedType.LPArray)> <Out> p0 As String(), _
+        Function GetOptionKeyPath(<MarshalAs(UnmanagedType.LPArray)> <Out> p0 As String(), _
                             <[In], MarshalAs(UnmanagedType.U4)> p1 As Integer) As Integer
 
         <PreserveSig>
-        Function CloneFormatSink(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDropTargetHandler, _
-                            <MarshalAs(UnmanagedType.Interface)> <Out> ByRef p1 As IDropTargetHandler) _
+        Function GetDropTarget(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDropTarget, _
+                            <MarshalAs(UnmanagedType.Interface)> <Out> ByRef p1 As IDropTarget) _
                                 As Integer
 
         <PreserveSig>
-        Function GetFormatObject(<MarshalAs(UnmanagedType.Interface)> <Out> ByRef p0 As Object) As Integer
+        Function GetExternal(<MarshalAs(UnmanagedType.Interface)> <Out> ByRef p0 As Object) As Integer
 
         <PreserveSig>
-        Function ResolveFormatName(<[In], MarshalAs(UnmanagedType.U4)> p0 As Integer, _
+        Function TranslateUrl(<[In], MarshalAs(UnmanagedType.U4)> p0 As Integer, _
                             <[In], MarshalAs(UnmanagedType.LPWStr)> p1 As String, _
                             <MarshalAs(UnmanagedType.LPWStr)> <Out> ByRef p2 As String) As Integer
 
@@ -269,7 +269,7 @@ Module NativeMethods
         ''' object than the one it received.
         ''' </summary>
         <PreserveSig>
-        Function TransferData(p0 As IDataObject, <Out> ByRef p1 As IDataObject) As Integer
+        Function FilterDataObject(p0 As IDataObject, <Out> ByRef p1 As IDataObject) As Integer
 
 
     End Interface
@@ -281,7 +281,7 @@ Module NativeMethods
     <ComImport()>
     <Guid("00000122-0000-0000-C000-000000000046")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-    Public Interface IDropTargetHandler
+    Public Interface IDropTarget
         <PreserveSig>
         Function DragEnter(<[In], MarshalAs(UnmanagedType.Interface)> p0 As Object, <[In], MarshalAs(UnmanagedType.U4)> p1 As Integer, <[In], MarshalAs(UnmanagedType.U8)> p2 As Long, <[In], Out> ByRef p3 As Integer) As Integer
         <PreserveSig>
@@ -298,10 +298,10 @@ Module NativeMethods
     <Guid("6d5140c1-7436-11ce-8034-00aa006009fa")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
     <ComVisible(True)>
-    Public Interface IInterfaceResolver
+    Public Interface IServiceProvider
 
         <PreserveSig>
-        Function QueryInterfaceHandle(<[In]> ByRef p0 As Guid, <[In]> ByRef p1 As Guid, <Out> ByRef p2 As IntPtr) As Integer
+        Function QueryService(<[In]> ByRef p0 As Guid, <[In]> ByRef p1 As Guid, <Out> ByRef p2 As IntPtr) As Integer
 
     End Interface
 
@@ -312,75 +312,75 @@ Module NativeMethods
     <ComImport()>
     <Guid("00000115-0000-0000-C000-000000000046")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-    Public Interface IOwnerLock
-        Function GetHandle() As IntPtr
+    Public Interface IOleInPlaceUIWindow
+        Function GetWindow() As IntPtr
 
         <PreserveSig>
-        Function SetLockState(p0 As Integer) As Integer
+        Function ContextSensitiveHelp(p0 As Integer) As Integer
 
         <PreserveSig>
-        Function GetState(<Out> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function GetBorder(<Out> p0 As ImageDrawHelper.NativeRect) As Integer
 
         <PreserveSig>
-        Function SetState(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function RequestBorderSpace(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
 
         <PreserveSig>
-        Function ValidateState(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function SetBorderSpace(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
 
-        Sub BindName(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IMessageSink, _
+        Sub SetActiveObject(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IOleInPlaceActiveObject, _
                         <[In], MarshalAs(UnmanagedType.LPWStr)> p1 As String)
 
     End Interface
 
     ''' <summary>
-    ''' GetWindowHandle follows the same rule as IOwnerLock.GetHandle. The other methods return
+    ''' GetWindow follows the same rule as IOleInPlaceUIWindow.GetWindow. The other methods return
     ''' their HRESULT directly.
     ''' </summary>
     <ComImport()>
     <Guid("00000116-0000-0000-C000-000000000046")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
-    Public Interface ISiteOwner
-        Function GetWindowHandle() As IntPtr
+    Public Interface IOleInPlaceFrame
+        Function GetWindow() As IntPtr
 
         <PreserveSig>
-        Function SetLocked(p0 As Integer) As Integer
+        Function ContextSensitiveHelp(p0 As Integer) As Integer
 
         <PreserveSig>
-        Function GetOwner(<Out> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function GetBorder(<Out> p0 As ImageDrawHelper.NativeRect) As Integer
 
         <PreserveSig>
-        Function SetOwner(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function RequestBorderSpace(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
 
         <PreserveSig>
-        Function ValidateOwner(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
+        Function SetBorderSpace(<[In]> p0 As ImageDrawHelper.NativeRect) As Integer
 
         <PreserveSig>
-        Function BindSite(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IMessageSink, _
+        Function SetActiveObject(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IOleInPlaceActiveObject, _
                         <[In], MarshalAs(UnmanagedType.LPWStr)> p1 As String) As Integer
 
         ''' <summary>
         ''' The buffer is marked In and Out, so the callee fills the caller's instance.
         ''' </summary>
         <PreserveSig>
-        Function GetCacheEntry(<[In]> p0 As IntPtr, <[In], Out> p1 As ImageDrawHelper.SixIntBuffer) As Integer
+        Function InsertMenus(<[In]> p0 As IntPtr, <[In], Out> p1 As ImageDrawHelper.SixIntBuffer) As Integer
 
 
         <PreserveSig>
-        Function SetCacheEntry(<[In]> p0 As IntPtr, <[In]> p1 As IntPtr, <[In]> p2 As IntPtr) As Integer
+        Function SetMenu(<[In]> p0 As IntPtr, <[In]> p1 As IntPtr, <[In]> p2 As IntPtr) As Integer
 
 
         <PreserveSig>
-        Function RemoveCacheEntry(<[In]> p0 As IntPtr) As Integer
+        Function RemoveMenus(<[In]> p0 As IntPtr) As Integer
 
         <PreserveSig>
-        Function SetTitle(<[In], MarshalAs(UnmanagedType.LPWStr)> p0 As String) As Integer
+        Function SetStatusText(<[In], MarshalAs(UnmanagedType.LPWStr)> p0 As String) As Integer
 
         <PreserveSig>
-        Function SetVisible(p0 As Boolean) As Integer
+        Function EnableModeless(p0 As Boolean) As Integer
 
 
         <PreserveSig>
-        Function SetDataFlags(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
+        Function TranslateAccelerator(<[In]> ByRef p0 As ImageDrawHelper.NativeRecord _
         , <[In], MarshalAs(UnmanagedType.U2)> p1 As Short) As Integer
 
 
@@ -389,18 +389,18 @@ Module NativeMethods
 
     ''' <summary>
     ''' ComVisible because this can be implemented in managed code and passed to
-    ''' IDocumentWriter.Advise.
+    ''' IOleObject.SetClientSite.
     ''' </summary>
     <ComImport()>
     <Guid("00000118-0000-0000-C000-000000000046")>
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
     <ComVisible(True)>
-    Public Interface IDataFormatProvider
+    Public Interface IOleClientSite
         <PreserveSig>
-        Function GetFlags() As Integer
+        Function SaveObject() As Integer
 
         <PreserveSig>
-        Function GetMonikerAt(<[In], MarshalAs(UnmanagedType.U4)> p0 As UInteger, _
+        Function GetMoniker(<[In], MarshalAs(UnmanagedType.U4)> p0 As UInteger, _
                             <[In], MarshalAs(UnmanagedType.U4)> p1 As UInteger, _
                             <Out, MarshalAs(UnmanagedType.Interface)> ByRef p2 As System.Runtime.InteropServices.ComTypes.IMoniker) As Integer
 
@@ -418,7 +418,7 @@ Module NativeMethods
 
 
     ''' <summary>
-    ''' Handing an IFormatEnumerator to SetUIHandler routes the document's calls for that interface
+    ''' Handing an IDocHostUIHandler to SetUIHandler routes the document's calls for that interface
     ''' to the managed implementation.
     ''' </summary>
     <ComImport()>
@@ -427,7 +427,7 @@ Module NativeMethods
     Friend Interface ICustomDoc
 
         <PreserveSig>
-        Sub SetUIHandler(p0 As IFormatEnumerator)
+        Sub SetUIHandler(p0 As IDocHostUIHandler)
 
     End Interface
 
@@ -439,16 +439,16 @@ Module NativeMethods
     <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
     <Guid("00000112-0000-0000-C000-000000000046")>
     <ComVisible(True)>
-    Friend Interface IDocumentWriter
+    Friend Interface IOleObject
         <PreserveSig>
-        Function Advise(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDataFormatProvider) As Integer
+        Function SetClientSite(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IOleClientSite) As Integer
 
         <PreserveSig>
-        Function GetProvider(<MarshalAs(UnmanagedType.Interface)> <Out> ByRef p0 As IDataFormatProvider _
+        Function GetClientSite(<MarshalAs(UnmanagedType.Interface)> <Out> ByRef p0 As IOleClientSite _
                             ) As Integer
 
         <PreserveSig>
-        Function SetPath(<[In], MarshalAs(UnmanagedType.LPWStr)> p0 As String, <[In], MarshalAs(UnmanagedType.LPWStr)> p1 As String) As Integer
+        Function SetHostNames(<[In], MarshalAs(UnmanagedType.LPWStr)> p0 As String, <[In], MarshalAs(UnmanagedType.LPWStr)> p1 As String) As Integer
 
         <PreserveSig>
         Function Close(<[In], MarshalAs(UnmanagedType.U4)> dwSaveOption As UInteger) As Integer
@@ -464,10 +464,10 @@ Module NativeMethods
                             p2 As ComTypes.IMoniker) As Integer
 
         <PreserveSig>
-        Function SendData(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDataObject, <[In], MarshalAs(UnmanagedType.Bool)> p1 As Boolean, <[In], MarshalAs(UnmanagedType.U4)> p2 As UInteger) As Integer
+        Function InitFromData(<[In], MarshalAs(UnmanagedType.Interface)> p0 As IDataObject, <[In], MarshalAs(UnmanagedType.Bool)> p1 As Boolean, <[In], MarshalAs(UnmanagedType.U4)> p2 As UInteger) As Integer
 
         <PreserveSig>
-        Function GetData(<[In], MarshalAs(UnmanagedType.U4)> p0 As UInteger, <Out, MarshalAs(UnmanagedType.Interface)> ByRef p1 As IDataObject) As Integer
+        Function GetClipboardData(<[In], MarshalAs(UnmanagedType.U4)> p0 As UInteger, <Out, MarshalAs(UnmanagedType.Interface)> ByRef p1 As IDataObject) As Integer
 
         <PreserveSig>
         Function GetObject(<MarshalAs(UnmanagedType.Interface)> <Out> ByRef p0 As Object) As Integer
